@@ -1,0 +1,34 @@
+Imports CalroDor.Domain
+Imports CalroDor.Settings
+
+Public Class NotificationServiceLogView
+
+    Private _clientInformation As ClientInformation
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+#Region "Public Properties"
+
+    Public Property ClientInformation As ClientInformation
+        Get
+            Return _clientInformation
+        End Get
+        Set(ByVal value As ClientInformation)
+            _clientInformation = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Matches the ERecordingEventArgs handler shape so it can be attached to a change event. It
+    ''' ignores the sender and replaces the stored value.
+    ''' </summary>
+    Public Sub SetClientInformation(ByVal sender As Object, ByVal e As ERecordingEventArgs(Of ClientInformation))
+        _clientInformation = e.Value
+
+    End Sub
+
+#End Region
+
+End Class
