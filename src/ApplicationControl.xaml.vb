@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports CalroDor.Domain
 Imports CalroDor.Settings
-Imports BrateNo_eRecording_Portal
+Imports DocuPro_eRecording_Portal
 
 
 Partial Public Class eRecordingControl
@@ -53,7 +53,7 @@ Partial Public Class eRecordingControl
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     ' Event handler that notifies when the submission information has been changed
-    Public Sub SetSubmissionInfo(sender As Object, e As ERecordingEventArgs(Of SubmissionInformation))
+    Public Sub SetSubmissionInfo(sender As Object, e As Domain.ERecordingEventArgs(Of SubmissionInformation))
         SubmissionInfo = e.Value
     End Sub
 
@@ -78,20 +78,20 @@ Partial Public Class eRecordingControl
         Dim result As String = String.Empty                                  ' The results of the request.
         ' If only Web Service or no option is checked, no branch below matches and this keeps
         ' the enum's default value.
-        Dim authenticationSource As BrateNo_eRecording_Portal.Domain.SourceType         ' Authentication Source of request.
+        Dim authenticationSource As DocuPro_eRecording_Portal.Domain.SourceType         ' Authentication Source of request.
 
         ' Failures from here on, such as no list selection, a non-numeric Tag or a proxy
         ' error, end up as message text in the result box.
         Try
             ' Determine authentication source based on radio button selection.
             If RadioButtonPlugin.IsChecked.Value Then
-                authenticationSource = BrateNo_eRecording_Portal.Domain.SourceType.Plugin
+                authenticationSource = DocuPro_eRecording_Portal.Domain.SourceType.LocalPlugin
             ElseIf RadioButtonService.IsChecked.GetValueOrDefault Then
-                authenticationSource = BrateNo_eRecording_Portal.Domain.SourceType.LegacyService
+                authenticationSource = DocuPro_eRecording_Portal.Domain.SourceType.Service
             ElseIf RadioButtonBasicService.IsChecked.GetValueOrDefault Then
-                authenticationSource = BrateNo_eRecording_Portal.Domain.SourceType.BasicAuthService
+                authenticationSource = DocuPro_eRecording_Portal.Domain.SourceType.BasicService
             ElseIf RadioButtonAlternateService.IsChecked.GetValueOrDefault Then
-                authenticationSource = BrateNo_eRecording_Portal.Domain.SourceType.AlternateService
+                authenticationSource = DocuPro_eRecording_Portal.Domain.SourceType.AlternateService
             End If
 
             ' The selected item must be a ListBoxItem whose Tag holds the integer value of a
@@ -171,7 +171,7 @@ Partial Public Class eRecordingControl
             Throw New NullReferenceException("The Submission information is not set.")
         Else
             ' Instance new authentication validator
-            Dim userAuthenticationValidator As New BrateNo_eRecording_Portal.Authentication.UserAuthenticationValidator
+            Dim userAuthenticationValidator As New DocuPro_eRecording_Portal.Authentication.UserAuthenticationValidator
             ' Validate the user name and password
             userAuthenticationValidator.Validate(submissionInformation.Username, submissionInformation.Password)
         End If

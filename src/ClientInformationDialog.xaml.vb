@@ -10,9 +10,9 @@ Imports CalroDor.Domain
 Partial Public Class ClientInformationDialog
     Inherits Window
 
-    Event OnClientInformationChanged As EventHandler(Of ERecordingEventArgs(Of ClientInformation))
+    Event OnClientInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of Settings.ClientInformation))
 
-    Sub New(ByVal clientInformation As ClientInformation)
+    Sub New(ByVal clientInformation As Settings.ClientInformation)
 
         ' This call is required by the designer.
         InitializeComponent()

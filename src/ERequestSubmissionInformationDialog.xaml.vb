@@ -7,7 +7,7 @@ Imports BrateNoNotificationModule
 
 Public Class ERequestSubmissionInformationDialog
 
-    Public Event OnSubmissionInformationChanged As EventHandler(Of ERecordingEventArgs(Of ERequestSubmissionInformation))
+    Public Event OnSubmissionInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of ERequestSubmissionInformation))
 
     Public Sub New(submissionInformation As ERequestSubmissionInformation)
 

@@ -65,7 +65,7 @@ Public Class InformationFactory
         ' Document API settings always come from application settings, never from the XML file,
         ' and are not written back.
         savedInfo.DocumentAPIInformation = New DocumentAPIInformation
-        savedInfo.DocumentAPIInformation.BrateNoServerAddress = My.Settings.DocumentAPIServerAddress
+        savedInfo.DocumentAPIInformation.DocuProServerAddress = My.Settings.DocumentAPIServerAddress
         savedInfo.DocumentAPIInformation.DocumentAPIPort = My.Settings.DocumentAPIPort
         savedInfo.DocumentAPIInformation.Username = My.Settings.DocumentAPIUser
         savedInfo.DocumentAPIInformation.Password = My.Settings.DocumentAPIPassword

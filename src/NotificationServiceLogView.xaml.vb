@@ -3,7 +3,7 @@ Imports CalroDor.Settings
 
 Public Class NotificationServiceLogView
 
-    Private _clientInformation As ClientInformation
+    Private _clientInformation As Settings.ClientInformation
 
     Public Sub New()
         InitializeComponent()
@@ -11,11 +11,11 @@ Public Class NotificationServiceLogView
 
 #Region "Public Properties"
 
-    Public Property ClientInformation As ClientInformation
+    Public Property ClientInformation As Settings.ClientInformation
         Get
             Return _clientInformation
         End Get
-        Set(ByVal value As ClientInformation)
+        Set(ByVal value As Settings.ClientInformation)
             _clientInformation = value
         End Set
     End Property
@@ -24,7 +24,7 @@ Public Class NotificationServiceLogView
     ''' Matches the ERecordingEventArgs handler shape so it can be attached to a change event. It
     ''' ignores the sender and replaces the stored value.
     ''' </summary>
-    Public Sub SetClientInformation(ByVal sender As Object, ByVal e As ERecordingEventArgs(Of ClientInformation))
+    Public Sub SetClientInformation(ByVal sender As Object, ByVal e As Domain.ERecordingEventArgs(Of Settings.ClientInformation))
         _clientInformation = e.Value
 
     End Sub

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 Public Class SendERequestNotificationWindow
     Private _notification As ERequestNotification

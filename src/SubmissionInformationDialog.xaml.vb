@@ -7,7 +7,7 @@ Imports BrateNoNotificationModule
 
 Public Class SubmissionInformationDialog
 
-    Public Event OnSubmissionInformationChanged As EventHandler(Of ERecordingEventArgs(Of SubmissionInformation))
+    Public Event OnSubmissionInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of SubmissionInformation))
 
     Public Sub New(submissionInformation As SubmissionInformation)
 

@@ -2,11 +2,11 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
-Imports BrateNo_TaxWise_Portal.Authentication
+Imports DocuPro_TaxWise_Portal.Authentication
 Imports CalroDor.Domain
 Imports CalroDor.Settings
 Imports BrateNoUtilities.Utility
-Imports BrateNo_eRecording_Portal.Domain
+Imports DocuPro_eRecording_Portal.Domain
 
 
 ''' <summary>
@@ -129,7 +129,7 @@ Public Class TaxWiseControl
     ''' The signature fits an event handler, so a publisher of ERecordingEventArgs can subscribe it
     ''' directly.
     ''' </summary>
-    Public Sub SetSubmissionInfo(sender As Object, e As ERecordingEventArgs(Of TaxWiseSubmissionInformation))
+    Public Sub SetSubmissionInfo(sender As Object, e As Domain.ERecordingEventArgs(Of TaxWiseSubmissionInformation))
         SubmissionInfo = e.Value
     End Sub
 
@@ -152,9 +152,9 @@ Public Class TaxWiseControl
 
             ' If neither button is checked, uploadSource keeps the default value of SourceType.
             If RadioButtonPlugin.IsChecked.Value Then
-                uploadSource = SourceType.Plugin
+                uploadSource = SourceType.LocalPlugin
             ElseIf RadioButtonWebService.IsChecked Then
-                uploadSource = SourceType.WebService
+                uploadSource = SourceType.BasicService
             End If
 
             Dim selection As ListBoxItem = CType(CallTypeListBox.SelectedItem, ListBoxItem)

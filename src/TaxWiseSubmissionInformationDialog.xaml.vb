@@ -15,13 +15,13 @@ Partial Public Class TaxWiseSubmissionInformationDialog
         Dim viewModel = New Viewmodel.TaxWiseSubmissionViewModel(submissionInformation)
         ' Callers listen on the dialog; the view model's sender and arguments are passed through
         ' unchanged.
-        AddHandler viewModel.SubmissionInformationChanged, Sub(o As Object, e As ERecordingEventArgs(Of TaxWiseSubmissionInformation))
+        AddHandler viewModel.SubmissionInformationChanged, Sub(o As Object, e As Domain.ERecordingEventArgs(Of TaxWiseSubmissionInformation))
                                                                RaiseEvent OnSubmissionInformationChanged(o, e)
                                                            End Sub
         DataContext = viewModel
     End Sub
 
-    Public Event OnSubmissionInformationChanged As EventHandler(Of ERecordingEventArgs(Of TaxWiseSubmissionInformation))
+    Public Event OnSubmissionInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of TaxWiseSubmissionInformation))
 
     ''' <summary>
     ''' Merely entering a field counts as a change, so tabbing through marks the settings dirty.

@@ -1,6 +1,6 @@
 Imports ERecordingModule.eRecording
 Imports ERecordingModule
-Imports BrateNo_eRecording_Portal
+Imports DocuPro_eRecording_Portal
 
 Public Class eRecordingProxy
     ''' <summary>
@@ -14,7 +14,7 @@ Public Class eRecordingProxy
     ''' <summary>
     ''' Set only in the constructor and sent with every connection request.
     ''' </summary>
-    Private _source As BrateNo_eRecording_Portal.Domain.SourceType
+    Private _source As DocuPro_eRecording_Portal.Domain.SourceType
 
     ''' <summary>
     ''' Sends a PRIA package to a vendor using the eRecordingModule dll
@@ -87,7 +87,7 @@ Public Class eRecordingProxy
     ''' <summary>
     ''' Throws when the submission info or its plugin address is missing, whatever the source.
     ''' </summary>
-    Public Sub New(ByVal submissionInfo As SubmissionInformation, ByVal source As BrateNo_eRecording_Portal.Domain.SourceType)
+    Public Sub New(ByVal submissionInfo As Settings.SubmissionInformation, ByVal source As DocuPro_eRecording_Portal.Domain.SourceType)
         If submissionInfo Is Nothing Then
             Throw New NullReferenceException("Submission Information is null or can not be found.")
         End If
@@ -99,21 +99,21 @@ Public Class eRecordingProxy
             _source = source
 
             ' A source not matched below keeps an empty address and the net.tcp binding name.
-            If source = BrateNo_eRecording_Portal.Domain.SourceType.Plugin Then
+            If source = DocuPro_eRecording_Portal.Domain.SourceType.LocalPlugin Then
                 If String.IsNullOrEmpty(submissionInfo.ERecordingPluginAddress) Then Throw New ArgumentNullException("Plugin address in the Submission Information object is null.")
                 If String.IsNullOrEmpty(submissionInfo.ERecordingPluginPort) Then Throw New ArgumentNullException("Plugin Port Number in the Submission Information object is null.")
                 _address = String.Format("net.tcp://{0}:{1}", submissionInfo.ERecordingPluginAddress, submissionInfo.ERecordingPluginPort)
-            ElseIf source = BrateNo_eRecording_Portal.Domain.SourceType.BrateNoService Then
+            ElseIf source = DocuPro_eRecording_Portal.Domain.SourceType.Service Then
                 ' Service sources use the configured URL as given and switch to the matching
                 ' binding name.
                 If String.IsNullOrEmpty(submissionInfo.ERecordingServiceURL) Then Throw New ArgumentNullException("eRecording Service URL in the Submission Information object is null.")
                 _address = submissionInfo.ERecordingServiceURL
                 _configName = _serviceConfigName
-            ElseIf source = BrateNo_eRecording_Portal.Domain.SourceType.BrateNoServiceBasic Then
+            ElseIf source = DocuPro_eRecording_Portal.Domain.SourceType.BasicService Then
                 If String.IsNullOrEmpty(submissionInfo.ERecordingBasicServiceURL) Then Throw New ArgumentNullException("eRecording Basic Service URL in the Submission Information object is null.")
                 _address = submissionInfo.ERecordingBasicServiceURL
                 _configName = _basicServiceConfigName
-            ElseIf source = BrateNo_eRecording_Portal.Domain.SourceType.AlternateService Then
+            ElseIf source = DocuPro_eRecording_Portal.Domain.SourceType.AlternateService Then
                 If String.IsNullOrEmpty(submissionInfo.ERecordingAlternateServiceURL) Then Throw New ArgumentNullException("Alternate eRecording Service URL in the Submission Information object is null.")
                 _address = submissionInfo.ERecordingAlternateServiceURL
                 _configName = _alternateServiceConfigName

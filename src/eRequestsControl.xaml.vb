@@ -5,10 +5,10 @@ Imports System.IO
 Imports System.Text
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
-Imports BrateNo_eRequest_Portal.Authentication
+Imports DocuPro_eRequest_Portal.Authentication
 Imports CalroDor.Domain
 Imports CalroDor.Settings
-Imports BrateNo_eRecording_Portal.Domain
+Imports DocuPro_eRecording_Portal.Domain
 
 
 Partial Public Class eRequestsControl
@@ -49,7 +49,7 @@ Partial Public Class eRequestsControl
         InitializeComponent()
     End Sub
 
-    Public Sub SetSubmissionInfo(ByVal sender As Object, ByVal e As ERecordingEventArgs(Of ERequestSubmissionInformation))
+    Public Sub SetSubmissionInfo(ByVal sender As Object, ByVal e As Domain.ERecordingEventArgs(Of ERequestSubmissionInformation))
         SubmissionInfo = e.Value
     End Sub
 
@@ -68,9 +68,9 @@ Partial Public Class eRequestsControl
             ' value.
             Dim selectedSourceType As SourceType
             If RadioButtonPlugin.IsChecked.Value Then
-                selectedSourceType = SourceType.Plugin
+                selectedSourceType = SourceType.LocalPlugin
             ElseIf RadioButtonWebService.IsChecked.GetValueOrDefault() Then
-                selectedSourceType = SourceType.WebService
+                selectedSourceType = SourceType.BasicService
             End If
 
             ' With no list item selected this is Nothing, and reading Tag throws; the Catch

@@ -1,6 +1,6 @@
 Imports System.Windows.Input
 
-Namespace Mvvm
+Namespace ViewModel.Mvvm
 	
 	''' <summary>
 	''' A command whose sole purpose is to 

@@ -23,7 +23,7 @@ Namespace Settings
         Private _toastForERecording As String = String.Empty
 
 #Region "config value"
-        Public Property BrateNoServerAddress() As String
+        Public Property DocuProServerAddress() As String
             Get
                 Return _brateNoServerAddress
             End Get
@@ -37,7 +37,7 @@ Namespace Settings
         ''' <summary>
         ''' Port is a string with no check that it is numeric.
         ''' </summary>
-        Public Property BrateNoServerPort() As String
+        Public Property DocuProServerPort() As String
             Get
                 Return _brateNoServerPort
             End Get

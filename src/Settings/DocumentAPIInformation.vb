@@ -40,13 +40,13 @@ Namespace Settings
         ''' <summary>
         ''' Gets or sets the name of the brateNo server
         ''' </summary>
-        Public Property BrateNoServerAddress As String
+        Public Property DocuProServerAddress As String
             Get
                 Return _brateNoServerAddress
             End Get
             Set(ByVal value As String)
                 _brateNoServerAddress = value
-                Notify("BrateNoServerAddress")
+                Notify("DocuProServerAddress")
             End Set
         End Property
         ''' <summary>

@@ -66,6 +66,7 @@ Public Class InformationFactory
         result.DocumentAPIInformation.Username = My.Settings.DocumentAPIUser
         result.DocumentAPIInformation.Password = My.Settings.DocumentAPIPassword
         result.DocumentAPIInformation.DocumentWebAPIUri = My.Settings.DocumentWebAPIUri
+        result.DocumentAPIInformation.MaxRecords = My.Settings.DocumentAPIMaxRecords
 
         Return result
     End Function

@@ -33,7 +33,7 @@ Namespace ViewModel
         Public Sub Closing()
             ' When the settings are unchanged, nothing is stored and no event is raised.
             If DocumentAPIInformation.IsChanged Then
-                Dim factory As New InformationFactory()
+                Dim factory As New Settings.InformationFactory()
                 factory.StoreInformation()
                 ' The store call runs first, so if it throws, no listener is notified.
                 RaiseEvent DocumentAPIInformationChanged(Me, New Domain.DocumentAPIEventArgs(Of Settings.DocumentAPIInformation)(_documentAPIInformation))
@@ -67,7 +67,7 @@ Namespace ViewModel
 
         Public Sub Closing()
             If SubmissionInformation.IsChanged Then
-                Dim factory As New InformationFactory()
+                Dim factory As New Settings.InformationFactory()
                 factory.StoreInformation()
                 RaiseEvent SubmissionInformationChanged(Me, New Domain.ERecordingEventArgs(Of Settings.TaxWiseSubmissionInformation)(_submissionInfo))
             End If
@@ -96,7 +96,7 @@ Namespace ViewModel
 
         Public Sub Closing()
             If SubmissionInformation.IsChanged Then
-                Dim factory As New InformationFactory()
+                Dim factory As New Settings.InformationFactory()
                 factory.StoreInformation()
                 RaiseEvent SubmissionInformationChanged(Me, New Domain.ERecordingEventArgs(Of Settings.ERequestSubmissionInformation)(_submissionInfo))
             End If
@@ -132,7 +132,7 @@ Namespace ViewModel
 
         Public Sub Closing()
             If ClientInformation.IsChanged Then
-                Dim factory As New InformationFactory()
+                Dim factory As New Settings.InformationFactory()
                 factory.StoreInformation()
                 RaiseEvent ClientInformationChanged(Me, New Domain.ERecordingEventArgs(Of Settings.ClientInformation)(_clientInformation))
             End If

@@ -9,14 +9,14 @@ Namespace ViewModel
         ''' <summary>
         ''' Shared, so every instance and every binding sees the same log.
         ''' </summary>
-        Private Shared _loggedEntries As Mvvm.SafeObservableCollection(Of BrateNoNotificationClient.NotificationLogEntry)
+        Private Shared _loggedEntries As Mvvm.SafeObservableCollection(Of DocuProNotificationClient.NotificationLogEntry)
 
-        Public Shared Property Log As Mvvm.SafeObservableCollection(Of BrateNoNotificationClient.NotificationLogEntry)
+        Public Shared Property Log As Mvvm.SafeObservableCollection(Of DocuProNotificationClient.NotificationLogEntry)
             Get
-                If _loggedEntries Is Nothing Then _loggedEntries = New Mvvm.SafeObservableCollection(Of BrateNoNotificationClient.NotificationLogEntry)()
+                If _loggedEntries Is Nothing Then _loggedEntries = New Mvvm.SafeObservableCollection(Of DocuProNotificationClient.NotificationLogEntry)()
                 Return _loggedEntries
             End Get
-            Private Set(value As Mvvm.SafeObservableCollection(Of BrateNoNotificationClient.NotificationLogEntry))
+            Private Set(value As Mvvm.SafeObservableCollection(Of DocuProNotificationClient.NotificationLogEntry))
                 _loggedEntries = value
             End Set
         End Property
@@ -24,7 +24,7 @@ Namespace ViewModel
         Public Sub New()
             ' Log.Add posts the entry to the log's dispatcher when the event comes from another
             ' thread.
-            AddHandler BrateNoNotificationClient.LogMessageObserver.NewLogEntry, Sub(s, e) Log.Add(e.Value)
+            AddHandler DocuProNotificationClient.LogMessageObserver.NewLogEntry, Sub(s, e) Log.Add(e.Value)
         End Sub
 
         Public Shared Sub CleanLog()
@@ -38,7 +38,7 @@ Namespace ViewModel
         Public ReadOnly Property RegisterClient As System.Windows.Input.ICommand
             Get
                 ' Created once on first read so every binding gets the same command.
-                If _registerClient Is Nothing Then _registerClient = New Mvvm.RelayCommand(Sub() BrateNoNotificationClient.modMain.RegisterWithBrateNoServerNotification())
+                If _registerClient Is Nothing Then _registerClient = New Mvvm.RelayCommand(Sub() DocuProNotificationClient.modMain.RegisterWithDocuProServerNotification())
                 Return _registerClient
             End Get
         End Property

@@ -27,15 +27,15 @@ Namespace ViewModel
         Public Sub New()
         End Sub
 
-        Public Event SubmissionInformationChanged As EventHandler(Of ERecordingEventArgs(Of SubmissionInformation))
+        Public Event SubmissionInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of SubmissionInformation))
 
         Public Sub Closing()
             ' Nothing is stored and no event is raised unless the information was changed.
             If SubmissionInformation.IsChanged Then
-                Dim infoFac As New InformationFactory
+                Dim infoFac As New Settings.InformationFactory
                 infoFac.StoreInformation()
                 ' Raised after storing, with the same instance this view model holds.
-                RaiseEvent SubmissionInformationChanged(Me, New ERecordingEventArgs(Of SubmissionInformation)(_submissionInfo))
+                RaiseEvent SubmissionInformationChanged(Me, New Domain.ERecordingEventArgs(Of SubmissionInformation)(_submissionInfo))
             End If
         End Sub
 

@@ -35,7 +35,7 @@ Namespace ViewModel.Mvvm
         ''' owning thread are queued in order.
         ''' </summary>
         Public Sub AppendList(values As IEnumerable(Of T))
-            For Each val In values
+            For Each val As T In values
                 Add(val)
             Next
         End Sub
