@@ -9,11 +9,13 @@ Public Class FirstStartFixture
     Public ReadOnly SettingsFilePath As String = $"{Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)}\{Settings.SettingsXml.SettingsFileName}"
     Public ReadOnly FileExistedBefore As Boolean
     Public ReadOnly Information As Settings.LocalInformation
+    Public ReadOnly WrittenSettings As XElement
 
     Public Sub New()
         If File.Exists(SettingsFilePath) Then File.Delete(SettingsFilePath)
         FileExistedBefore = File.Exists(SettingsFilePath)
         Information = New Settings.InformationFactory().GetInformation()
+        WrittenSettings = XElement.Parse(File.ReadAllText(SettingsFilePath))
     End Sub
 End Class
 
@@ -33,8 +35,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub FirstStartWritesTheDefaultsFileAndReturnsItsValues()
         Assert.False(_start.FileExistedBefore)
-        Dim written = XElement.Parse(File.ReadAllText(_start.SettingsFilePath))
-        Assert.Equal("1.0", written.@version)
+        Assert.Equal("1.0", _start.WrittenSettings.@version)
         Dim info = _start.Information
         Assert.Equal(1.0, info.Version)
         Assert.Equal("SIMP", info.SubmissionInformation.VendorCode)
@@ -43,5 +44,88 @@ Public Class SettingsTests
         Assert.Equal("yes", info.ClientInformation.SoundForERecording)
         Assert.Equal(500, info.DocumentAPIInformation.MaxRecords)
         Assert.Same(info, New Settings.InformationFactory().GetInformation())
+    End Sub
+
+    ''' <summary>
+    ''' Closing stores the whole cached settings object, so the file then holds what the dialog changed.
+    ''' </summary>
+    Private Function closeAndReadFile(closing As Action) As XElement
+        File.Delete(_start.SettingsFilePath)
+        closing()
+        Return XElement.Parse(File.ReadAllText(_start.SettingsFilePath))
+    End Function
+
+    <Fact>
+    Public Sub ERecordingDialogStoresAChangedSubmissionAndRaisesTheEvent()
+        Dim viewModel As New ViewModel.SubmissionViewModel(_start.Information.SubmissionInformation)
+        Dim raised As Settings.SubmissionInformation = Nothing
+        AddHandler viewModel.SubmissionInformationChanged, Sub(s, e) raised = e.Value
+        viewModel.SubmissionInformation.ERecordingPluginAddress = "127.0.0.1"
+        viewModel.SubmissionInformation.SetToDirty()
+        Dim stored = closeAndReadFile(AddressOf viewModel.Closing)
+        Assert.Equal("127.0.0.1", stored.<SubmissionInformation>.<ERecordingPluginAddress>.Value)
+        Assert.Same(_start.Information.SubmissionInformation, raised)
+    End Sub
+
+    <Fact>
+    Public Sub ERequestDialogStoresAChangedSubmissionAndRaisesTheEvent()
+        Dim viewModel As New ViewModel.ERequestSubmissionViewModel(_start.Information.ERequestSubmissionInformation)
+        Dim raised As Settings.ERequestSubmissionInformation = Nothing
+        AddHandler viewModel.SubmissionInformationChanged, Sub(s, e) raised = e.Value
+        viewModel.SubmissionInformation.ERequestBasicServiceURL = "http://127.0.0.1:8733/"
+        viewModel.SubmissionInformation.SetToDirty()
+        Dim stored = closeAndReadFile(AddressOf viewModel.Closing)
+        Assert.Equal("http://127.0.0.1:8733/", stored.<ERequestSubmissionInformation>.<ERequestBasicServiceURL>.Value)
+        Assert.Same(_start.Information.ERequestSubmissionInformation, raised)
+    End Sub
+
+    <Fact>
+    Public Sub TaxWiseDialogStoresAChangedSubmissionAndRaisesTheEvent()
+        Dim viewModel As New ViewModel.TaxWiseSubmissionViewModel(_start.Information.TaxWiseSubmissionInformation)
+        Dim raised As Settings.TaxWiseSubmissionInformation = Nothing
+        AddHandler viewModel.SubmissionInformationChanged, Sub(s, e) raised = e.Value
+        viewModel.SubmissionInformation.TaxWisePluginPort = "8744"
+        viewModel.SubmissionInformation.SetToDirty()
+        Dim stored = closeAndReadFile(AddressOf viewModel.Closing)
+        Assert.Equal("8744", stored.<TaxWiseSubmissionInformation>.<TaxWisePluginPort>.Value)
+        Assert.Same(_start.Information.TaxWiseSubmissionInformation, raised)
+    End Sub
+
+    <Fact>
+    Public Sub ClientDialogStoresChangedClientInformationAndRaisesTheEvent()
+        Dim viewModel As New ViewModel.ClientViewModel(_start.Information.ClientInformation)
+        Dim raised As Settings.ClientInformation = Nothing
+        AddHandler viewModel.ClientInformationChanged, Sub(s, e) raised = e.Value
+        viewModel.ClientInformation.DocuProServerAddress = "localhost"
+        viewModel.ClientInformation.SetToDirty()
+        Dim stored = closeAndReadFile(AddressOf viewModel.Closing)
+        Assert.Equal("localhost", stored.<ClientInformation>.<DocuProServerLocation>.Value)
+        Assert.Same(_start.Information.ClientInformation, raised)
+    End Sub
+
+    ''' <summary>
+    ''' The file has no Document API section: MainWindow's handler of the event saves these values
+    ''' to My.Settings instead.
+    ''' </summary>
+    <Fact>
+    Public Sub DocumentAPIDialogStoresAndRaisesTheEventWithTheChangedValues()
+        Dim viewModel As New ViewModel.DocumentAPIInformationViewModel(_start.Information.DocumentAPIInformation)
+        Dim raised As Settings.DocumentAPIInformation = Nothing
+        AddHandler viewModel.DocumentAPIInformationChanged, Sub(s, e) raised = e.Value
+        viewModel.DocumentAPIInformation.Username = "clerk"
+        viewModel.DocumentAPIInformation.SetToDirty()
+        closeAndReadFile(AddressOf viewModel.Closing)
+        Assert.Equal("clerk", raised.Username)
+    End Sub
+
+    <Fact>
+    Public Sub UnchangedInformationIsNotStoredAndRaisesNoEvent()
+        Dim viewModel As New ViewModel.SubmissionViewModel(New Settings.SubmissionInformation)
+        Dim raised = False
+        AddHandler viewModel.SubmissionInformationChanged, Sub(s, e) raised = True
+        File.Delete(_start.SettingsFilePath)
+        viewModel.Closing()
+        Assert.False(File.Exists(_start.SettingsFilePath))
+        Assert.False(raised)
     End Sub
 End Class
