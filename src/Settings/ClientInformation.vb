@@ -10,7 +10,7 @@ Namespace Settings
     ''' a property as well.
     ''' </remarks>
     Public Class ClientInformation
-        Inherits AChangeable
+        Inherits Domain.AChangeable
 
         ' Used to build web url
         Private _brateNoServerPort As String = String.Empty

@@ -10,7 +10,7 @@ Namespace Settings
     ''' a property as well.
     ''' </remarks>
     Public Class DocumentAPIInformation
-        Inherits AChangeable
+        Inherits Domain.AChangeable
 
         ' Used to limit the amount of records returned by a search
         Private _maxRecords As Int32 = 500

@@ -10,7 +10,7 @@ Namespace Settings
     ''' a property as well.
     ''' </remarks>
     Public Class ERequestSubmissionInformation
-        Inherits AChangeable
+        Inherits Domain.AChangeable
 
         ' Used to build web url
         Private _pluginAddress As String = String.Empty

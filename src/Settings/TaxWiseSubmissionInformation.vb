@@ -11,7 +11,7 @@ Namespace Settings
     ''' a property as well.
     ''' </remarks>
     Public Class TaxWiseSubmissionInformation
-        Inherits AChangeable
+        Inherits Domain.AChangeable
 
         ' Used to build web url
         Private _package As XElement

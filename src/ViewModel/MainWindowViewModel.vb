@@ -8,7 +8,7 @@ Namespace ViewModel
     ''' when they have changed.
     ''' </summary>
     Public Class DocumentAPIInformationViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         Private ReadOnly _documentAPIInformation As New Settings.DocumentAPIInformation
         Public Event DocumentAPIInformationChanged As EventHandler(Of Domain.DocumentAPIEventArgs(Of Settings.DocumentAPIInformation))
 
@@ -43,7 +43,7 @@ Namespace ViewModel
     End Class
 
     Public Class TaxWiseSubmissionViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         ''' <summary>
         ''' The parameterized constructor replaces this default instance with the caller's object,
         ''' so changes made by others show up here.
@@ -76,7 +76,7 @@ Namespace ViewModel
     End Class
 
     Public Class ERequestSubmissionViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         Private _submissionInfo As New Settings.ERequestSubmissionInformation
         Public Event SubmissionInformationChanged As EventHandler(Of Domain.ERecordingEventArgs(Of Settings.ERequestSubmissionInformation))
 
@@ -108,7 +108,7 @@ Namespace ViewModel
     ''' Holds client settings, which are stored and reported on Closing when changed.
     ''' </summary>
     Public Class ClientViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         ''' <summary>
         ''' Unlike the other settings models, this starts as Nothing. Closing needs a
         ''' ClientInformation, so use the parameterized constructor.
@@ -141,7 +141,7 @@ Namespace ViewModel
     End Class
 
     Public Class MainWindowViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         ''' <summary>
         ''' Client notifications start switched on, while the two request switches start off.
         ''' </summary>

@@ -8,7 +8,7 @@ Imports CalroDor.Domain
 Namespace ViewModel
 
     Public Class SubmissionViewModel
-        Inherits AChangeable
+        Inherits Domain.AChangeable
         Private _submissionInfo As New SubmissionInformation
 
         Public ReadOnly Property SubmissionInformation() As SubmissionInformation
