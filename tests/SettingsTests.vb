@@ -39,11 +39,33 @@ Public Class SettingsTests
         Dim info = _start.Information
         Assert.Equal(1.0, info.Version)
         Assert.Equal("SIMP", info.SubmissionInformation.VendorCode)
+        Assert.Equal("8733", info.SubmissionInformation.ERecordingPluginPort)
         Assert.Equal("YOUR_VENDOR_USERNAME", info.SubmissionInformation.Username)
         Assert.Equal("8733", info.ClientInformation.DocuProServerPort)
         Assert.Equal("yes", info.ClientInformation.SoundForERecording)
         Assert.Equal(500, info.DocumentAPIInformation.MaxRecords)
         Assert.Same(info, New Settings.InformationFactory().GetInformation())
+    End Sub
+
+    ''' <summary>
+    ''' The factory keeps what it loaded for the whole run: this test clears that cache for each of
+    ''' its own loads and puts it back.
+    ''' </summary>
+    <Fact>
+    Public Sub AStoredFileOlderThanTheDefaultsIsReplacedAndACurrentOneIsKept()
+        Dim cache = GetType(Settings.InformationFactory).GetField("_localInformation", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim loaded = cache.GetValue(Nothing)
+        Try
+            File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""0.9""><SubmissionInformation><VendorCode>OLD</VendorCode></SubmissionInformation></LocalCommunicator>")
+            cache.SetValue(Nothing, Nothing)
+            Assert.Equal("SIMP", New Settings.InformationFactory().GetInformation().SubmissionInformation.VendorCode)
+            Assert.Equal("SIMP", XElement.Parse(File.ReadAllText(_start.SettingsFilePath)).<SubmissionInformation>.<VendorCode>.Value)
+            File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""1""><SubmissionInformation><VendorCode>KEPT</VendorCode></SubmissionInformation></LocalCommunicator>")
+            cache.SetValue(Nothing, Nothing)
+            Assert.Equal("KEPT", New Settings.InformationFactory().GetInformation().SubmissionInformation.VendorCode)
+        Finally
+            cache.SetValue(Nothing, loaded)
+        End Try
     End Sub
 
     ''' <summary>

@@ -9,8 +9,8 @@ Public Class SettingsXml
         Return _
             <LocalCommunicator version="1.0">
                 <SubmissionInformation>
-                    <DocuProServerLocation>192.168.100.236</DocuProServerLocation>
-                    <DocuProServerPort>8733</DocuProServerPort>
+                    <ERecordingPluginAddress>192.168.100.236</ERecordingPluginAddress>
+                    <ERecordingPluginPort>8733</ERecordingPluginPort>
                     <VendorUsername>YOUR_VENDOR_USERNAME</VendorUsername>
                     <VendorPassword>YOUR_VENDOR_PASSWORD</VendorPassword>
                     <VendorCode>SIMP</VendorCode>
