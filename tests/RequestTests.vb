@@ -55,6 +55,14 @@ Public Class RequestTests
     End Sub
 
     <Fact>
+    Public Sub EachServiceRouteTakesItsOwnUrl()
+        Dim info As New Settings.SubmissionInformation With {.ERecordingPluginAddress = "127.0.0.1", .ERecordingBasicServiceURL = _server.BaseUrl}
+        Dim noServiceUrl = Assert.Throws(Of ArgumentNullException)(Function() New Domain.eRecordingProxy(info, SourceType.Service))
+        Assert.Contains("eRecording Service URL in the Submission Information object is null.", noServiceUrl.Message)
+        Assert.Equal("True", New Domain.eRecordingProxy(info, SourceType.BasicService).CanConnect())
+    End Sub
+
+    <Fact>
     Public Sub ERequestFormsFieldsAndSubmissionThroughTheBasicService()
         Dim info As New Settings.ERequestSubmissionInformation With {.ERequestPluginAddress = "127.0.0.1", .ERequestBasicServiceURL = _server.BaseUrl}
         Dim proxy As New eRequestProxy(info, SourceType.BasicService)
