@@ -173,7 +173,7 @@ Namespace DocuProNotificationClient
         End Sub
 
         Public Sub Notify(container As NotificationContainer)
-            Post(_base, "Notification", "Notify", NotificationXml.Write(container))
+            NotificationConnector.Notify(container, $"{Address}:{Port}")
         End Sub
 
         ''' <summary>
