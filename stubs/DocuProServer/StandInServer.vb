@@ -1,8 +1,8 @@
 ' A plain stand-in for the DocuPro server (county-records document server),
 ' written for testing the program. It is not the real server.
-' Every call is http://127.0.0.1:<port>/<Area>/<Operation>; arguments come in the query string,
-' a large text argument as the UTF-8 body. Replies are XML or plain text; errors are 400/404/500
-' with the message as the body. All state is in memory, per instance.
+' Every call is http://127.0.0.1:<port>/<Area>/<Operation>, or the same with localhost; arguments
+' come in the query string, a large text argument as the UTF-8 body. Replies are XML or plain
+' text; errors are 400/404/500 with the message as the body. All state is in memory, per instance.
 
 Public Class StandInServer
     Private ReadOnly port As Integer
@@ -42,6 +42,7 @@ Public Class StandInServer
     Public Sub Start()
         Dim l As New Net.HttpListener()
         l.Prefixes.Add($"http://127.0.0.1:{port}/")
+        l.Prefixes.Add($"http://localhost:{port}/")
         l.Start()
         listener = l
         loopThread = New Threading.Thread(Sub() Listen(l)) With {.IsBackground = True}
