@@ -158,8 +158,11 @@ Namespace DocuProNotificationClient
         Friend Property Address As String
         Friend Property Port As String
 
+        ''' <summary>
+        ''' The program holds one registration: the one made last, by this manager or another, ends first.
+        ''' </summary>
         Public Sub RegisterClient(address As String, port As String)
-            Unregister()
+            LastManager?.Unregister()
             Me.Address = address
             Me.Port = port
             _base = BaseAddress($"http://{address}:{port}")
