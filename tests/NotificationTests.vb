@@ -58,23 +58,23 @@ Public Class NotificationTests
         Dim logView As New ViewModel.NotificationServiceLogViewModel
         Dim log = ViewModel.NotificationServiceLogViewModel.Log
         Dim manager = register()
-        Dim loud As New AlertProvider("yes", "yes", True)
-        Dim quiet As New AlertProvider("yes", "no", True)
-        Dim sounds As New List(Of AlertProvider)
+        Dim sounds As New List(Of String)
         Dim toasts As New List(Of String)
-        For Each provider In {loud, quiet}
-            provider.AttachEvent(modMain.DocuProNotifier)
-            AddHandler provider.SoundMessageReceived, Sub(s, e) If e.Value.ShouldPlaySound Then sounds.Add(e.Value)
-            AddHandler provider.ToastMessageReceived, Sub(s, e) toasts.Add(e.Value.Toast)
+        Dim providers = {New AlertProvider("yes", "yes", True), New AlertProvider("yes", "no", True)}
+        Dim messages = {"Counter closes at noon", "Counter opens at one"}
+        For i = 0 To 1
+            providers(i).AttachEvent(modMain.DocuProNotifier)
+            AddHandler providers(i).SoundMessageReceived, Sub(s, e) If e.Value.ShouldPlaySound Then sounds.Add(e.Value.Toast)
+            AddHandler providers(i).ToastMessageReceived, Sub(s, e) toasts.Add(e.Value.Toast)
+            Dim notify = MessageFactory.GetContainer(NotifyType.Info)
+            notify.Type = NotifyType.Info
+            notify.Message = messages(i)
+            manager.Notify(notify)
+            Assert.True(pumpUntil(Function() log.Any(Function(entry) entry.Message = notify.Message)))
         Next
-        Dim notify = MessageFactory.GetContainer(NotifyType.Info)
-        notify.Type = NotifyType.Info
-        notify.Message = "Counter closes at noon"
-        manager.Notify(notify)
-        Assert.True(pumpUntil(Function() log.Any(Function(entry) entry.Message = "Counter closes at noon")))
         manager.Unregister()
-        Assert.Equal({loud}, sounds)
-        Assert.Equal({"Counter closes at noon", "Counter closes at noon"}, toasts)
+        Assert.Equal({"Counter closes at noon"}, sounds)
+        Assert.Equal(messages, toasts)
     End Sub
 
     <Fact>

@@ -108,6 +108,11 @@ Namespace DocuProNotificationClient
     Public Class Notifier
         Public Event NotificationReceived As EventHandler(Of DocuProEventArgs(Of NotificationContainer))
 
+        ''' <summary>
+        ''' The alert provider attached last; attaching another one takes its place.
+        ''' </summary>
+        Friend Property AlertProvider As AlertProvider
+
         Friend Sub Raise(container As NotificationContainer)
             RaiseEvent NotificationReceived(Me, New DocuProEventArgs(Of NotificationContainer)(container))
         End Sub
@@ -242,6 +247,8 @@ Namespace DocuProNotificationClient
         Public Property Toast As String
 
         Public Sub AttachEvent(notifier As Notifier)
+            If notifier.AlertProvider IsNot Nothing Then RemoveHandler notifier.NotificationReceived, AddressOf notifier.AlertProvider.alert
+            notifier.AlertProvider = Me
             AddHandler notifier.NotificationReceived, AddressOf alert
         End Sub
 
