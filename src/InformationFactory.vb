@@ -88,8 +88,9 @@ Public Class InformationFactory
             End If
 
         Catch ex As Exception
-            ' A read failure falls back to the built-in defaults instead of throwing.
-            Return SettingsXml.SettingsFile
+            ' A read failure is passed on, so the next save cannot overwrite the stored settings
+            ' with the built-in defaults.
+            Throw
         End Try
 
         Return settingsText
@@ -112,13 +113,14 @@ Public Class InformationFactory
 New SubmissionInformation() With
 {
     .ERecordingPluginAddress = settings1.<SubmissionInformation>.<ERecordingPluginAddress>.Value,
-    .Password = settings1.<SubmissionInformation>.<VendorPassword>.Value,
+    .Password = CalroDor.Settings.InformationFactory.decryptPassword(settings1.<SubmissionInformation>.<VendorPassword>.Value),
     .Username = settings1.<SubmissionInformation>.<VendorUsername>.Value,
     .ERecordingPluginPort = settings1.<SubmissionInformation>.<ERecordingPluginPort>.Value,
     .ERecordingServiceURL = settings1.<SubmissionInformation>.<ERecordingServiceURL>.Value,
      .ERecordingBasicServiceURL = settings1.<SubmissionInformation>.<ERecordingBasicServiceURL>.Value,
      .ERecordingAlternateServiceURL = settings1.<SubmissionInformation>.<ERecordingAlternateServiceURL>.Value,
-      .VendorCode = settings1.<SubmissionInformation>.<VendorCode>.Value
+      .VendorCode = settings1.<SubmissionInformation>.<VendorCode>.Value,
+      .Version = settings1.<SubmissionInformation>.@version.ToDouble()
 },
 New ClientInformation() With
 {
@@ -155,7 +157,7 @@ New ClientInformation() With
                            New XElement("ERecordingBasicServiceURL", info.ERecordingBasicServiceURL),
                            New XElement("ERecordingAlternateServiceURL", info.ERecordingAlternateServiceURL),
                            New XElement("VendorUsername", info.Username),
-                           New XElement("VendorPassword", info.Password),
+                           New XElement("VendorPassword", CalroDor.Settings.InformationFactory.encryptPassword(info.Password)),
                            New XElement("VendorCode", info.VendorCode)),
                New XElement("ClientInformation",
                   New XElement("BrateNoServerLocation", ci.BrateNoServerAddress),

@@ -48,24 +48,39 @@ Public Class SettingsTests
     End Sub
 
     ''' <summary>
-    ''' The factory keeps what it loaded for the whole run: this test clears that cache for each of
-    ''' its own loads and puts it back.
+    ''' The factory keeps what it loaded for the whole run: this loads the file afresh, as the next
+    ''' start does, and puts the run's cache back.
     ''' </summary>
-    <Fact>
-    Public Sub AStoredFileOlderThanTheDefaultsIsReplacedAndACurrentOneIsKept()
+    Private Shared Function loadAsNextStart() As Settings.LocalInformation
         Dim cache = GetType(Settings.InformationFactory).GetField("_localInformation", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         Dim loaded = cache.GetValue(Nothing)
+        cache.SetValue(Nothing, Nothing)
         Try
-            File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""0.9""><SubmissionInformation><VendorCode>OLD</VendorCode></SubmissionInformation></LocalCommunicator>")
-            cache.SetValue(Nothing, Nothing)
-            Assert.Equal("SIMP", New Settings.InformationFactory().GetInformation().SubmissionInformation.VendorCode)
-            Assert.Equal("SIMP", XElement.Parse(File.ReadAllText(_start.SettingsFilePath)).<SubmissionInformation>.<VendorCode>.Value)
-            File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""1""><SubmissionInformation><VendorCode>KEPT</VendorCode></SubmissionInformation></LocalCommunicator>")
-            cache.SetValue(Nothing, Nothing)
-            Assert.Equal("KEPT", New Settings.InformationFactory().GetInformation().SubmissionInformation.VendorCode)
+            Return New Settings.InformationFactory().GetInformation()
         Finally
             cache.SetValue(Nothing, loaded)
         End Try
+    End Function
+
+    <Fact>
+    Public Sub AStoredFileOlderThanTheDefaultsIsReplacedAndACurrentOneIsKept()
+        File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""0.9""><SubmissionInformation><VendorCode>OLD</VendorCode></SubmissionInformation></LocalCommunicator>")
+        Assert.Equal("SIMP", loadAsNextStart().SubmissionInformation.VendorCode)
+        Assert.Equal("SIMP", XElement.Parse(File.ReadAllText(_start.SettingsFilePath)).<SubmissionInformation>.<VendorCode>.Value)
+        File.WriteAllText(_start.SettingsFilePath, "<LocalCommunicator version=""1""><SubmissionInformation><VendorCode>KEPT</VendorCode><VendorPassword>typed-in</VendorPassword></SubmissionInformation></LocalCommunicator>")
+        Dim kept = loadAsNextStart().SubmissionInformation
+        Assert.Equal("KEPT", kept.VendorCode)
+        Assert.Equal("typed-in", kept.Password)
+    End Sub
+
+    <Fact>
+    Public Sub AStoredFileThatCannotBeReadFailsTheLoadAndIsLeftAsItWas()
+        Dim stored = "<LocalCommunicator version=""1""><SubmissionInformation><VendorCode>MINE</VendorCode></SubmissionInformation></LocalCommunicator>"
+        File.WriteAllText(_start.SettingsFilePath, stored)
+        Using File.Open(_start.SettingsFilePath, FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.Throws(Of IOException)(Function() loadAsNextStart())
+        End Using
+        Assert.Equal(stored, File.ReadAllText(_start.SettingsFilePath))
     End Sub
 
     ''' <summary>
@@ -83,9 +98,12 @@ Public Class SettingsTests
         Dim raised As Settings.SubmissionInformation = Nothing
         AddHandler viewModel.SubmissionInformationChanged, Sub(s, e) raised = e.Value
         viewModel.SubmissionInformation.ERecordingPluginAddress = "127.0.0.1"
+        viewModel.SubmissionInformation.Password = "vendor-secret"
         viewModel.SubmissionInformation.SetToDirty()
         Dim stored = closeAndReadFile(AddressOf viewModel.Closing)
         Assert.Equal("127.0.0.1", stored.<SubmissionInformation>.<ERecordingPluginAddress>.Value)
+        Assert.DoesNotContain("vendor-secret", stored.ToString())
+        Assert.Equal("vendor-secret", loadAsNextStart().SubmissionInformation.Password)
         Assert.Same(_start.Information.SubmissionInformation, raised)
     End Sub
 

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Security.Cryptography
+Imports System.Text
 Imports CalroDor.Domain
 
 Namespace Settings
@@ -87,10 +89,9 @@ Public Class InformationFactory
             End If
 
         Catch ex As Exception
-            ' On a read error the built-in defaults are returned in place of the file. Their
-            ' version equals the defaults' version, so initializeSession uses them without
-            ' rewriting the file.
-            Return SettingsXml.SettingsFile()
+            ' A read error is passed on: loading the defaults here would let the next save
+            ' overwrite the stored settings with them.
+            Throw
         End Try
 
         Return contents
@@ -115,29 +116,32 @@ Public Class InformationFactory
                        ' values, and several e-recording values, as Nothing.
                        Dim info = New SubmissionInformation() With {
                 .ERecordingPluginAddress = settings.Elements("SubmissionInformation").Elements("ERecordingPluginAddress").Value,
-                .Password = settings.Elements("SubmissionInformation").Elements("VendorPassword").Value,
+                .Password = decryptPassword(settings.Elements("SubmissionInformation").Elements("VendorPassword").Value),
                 .Username = settings.Elements("SubmissionInformation").Elements("VendorUsername").Value,
                 .ERecordingPluginPort = settings.Elements("SubmissionInformation").Elements("ERecordingPluginPort").Value,
                 .ERecordingServiceURL = settings.Elements("SubmissionInformation").Elements("ERecordingServiceURL").Value,
                 .ERecordingBasicServiceURL = settings.Elements("SubmissionInformation").Elements("ERecordingBasicServiceURL").Value,
                 .ERecordingAlternateServiceURL = settings.Elements("SubmissionInformation").Elements("ERecordingAlternateServiceURL").Value,
-                .VendorCode = settings.Elements("SubmissionInformation").Elements("VendorCode").Value
+                .VendorCode = settings.Elements("SubmissionInformation").Elements("VendorCode").Value,
+                .Version = settings.Elements("SubmissionInformation").@version.ToDouble()
                        }
 
                        Dim eRequest = New ERequestSubmissionInformation() With {
                     .ERequestPluginAddress = settings.Elements("ERequestSubmissionInformation").Elements("ERequestPluginAddress").Value,
-                    .Password = settings.Elements("ERequestSubmissionInformation").Elements("Password").Value,
+                    .Password = decryptPassword(settings.Elements("ERequestSubmissionInformation").Elements("Password").Value),
                     .Username = settings.Elements("ERequestSubmissionInformation").Elements("Username").Value,
                     .ERequestPluginPort = settings.Elements("ERequestSubmissionInformation").Elements("ERequestPluginPort").Value,
-                    .ERequestBasicServiceURL = settings.Elements("ERequestSubmissionInformation").Elements("ERequestBasicServiceURL").Value
+                    .ERequestBasicServiceURL = settings.Elements("ERequestSubmissionInformation").Elements("ERequestBasicServiceURL").Value,
+                    .Version = settings.Elements("ERequestSubmissionInformation").@version.ToDouble()
                        }
 
                        Dim taxWise = New TaxWiseSubmissionInformation() With {
                     .TaxWisePluginAddress = settings.Elements("TaxWiseSubmissionInformation").Elements("TaxWisePluginAddress").Value,
-                    .Password = settings.Elements("TaxWiseSubmissionInformation").Elements("Password").Value,
+                    .Password = decryptPassword(settings.Elements("TaxWiseSubmissionInformation").Elements("Password").Value),
                     .Username = settings.Elements("TaxWiseSubmissionInformation").Elements("Username").Value,
                     .TaxWisePluginPort = settings.Elements("TaxWiseSubmissionInformation").Elements("TaxWisePluginPort").Value,
-                    .TaxWiseBasicServiceURL = settings.Elements("TaxWiseSubmissionInformation").Elements("TaxWiseBasicServiceURL").Value
+                    .TaxWiseBasicServiceURL = settings.Elements("TaxWiseSubmissionInformation").Elements("TaxWiseBasicServiceURL").Value,
+                    .Version = settings.Elements("TaxWiseSubmissionInformation").@version.ToDouble()
                        }
 
                        Dim client = New ClientInformation() With {
@@ -147,9 +151,8 @@ Public Class InformationFactory
                     .ToastForERecording = settings.Elements("ClientInformation").Elements("ShowToastForERecording").Value
                       }
 
-                       ' Only the root's version attribute is read. The per-section version
-                       ' attributes written by convertInfoToXml are not, so section Version values
-                       ' stay 0 after loading.
+                       ' The root's version attribute is compared with the defaults' version; each
+                       ' section's own version attribute becomes that section's Version.
                        Return New With {
                     .Version = settings.@version.ToDouble(),
                     .Info = info,
@@ -188,7 +191,7 @@ Public Class InformationFactory
         Dim version As Double = localInformation.Version
 
         ' LINQ to XML escapes embedded values as text. A Nothing value yields an empty element,
-        ' which loads back as an empty string.
+        ' which loads back as an empty string. Passwords are written encrypted for the current user.
         Return _
             <LocalCommunicator version=<%= version.ToString %>>
                 <SubmissionInformation version=<%= info.Version.ToString %>>
@@ -198,7 +201,7 @@ Public Class InformationFactory
                     <ERecordingBasicServiceURL><%= info.ERecordingBasicServiceURL %></ERecordingBasicServiceURL>
                     <ERecordingAlternateServiceURL><%= info.ERecordingAlternateServiceURL %></ERecordingAlternateServiceURL>
                     <VendorUsername><%= info.Username %></VendorUsername>
-                    <VendorPassword><%= info.Password %></VendorPassword>
+                    <VendorPassword><%= encryptPassword(info.Password) %></VendorPassword>
                     <VendorCode><%= info.VendorCode %></VendorCode>
                 </SubmissionInformation>
                 <ERequestSubmissionInformation version=<%= eRequest.Version.ToString %>>
@@ -206,14 +209,14 @@ Public Class InformationFactory
                     <ERequestPluginPort><%= eRequest.ERequestPluginPort %></ERequestPluginPort>
                     <ERequestBasicServiceURL><%= eRequest.ERequestBasicServiceURL %></ERequestBasicServiceURL>
                     <Username><%= eRequest.Username %></Username>
-                    <Password><%= eRequest.Password %></Password>
+                    <Password><%= encryptPassword(eRequest.Password) %></Password>
                 </ERequestSubmissionInformation>
                 <TaxWiseSubmissionInformation version=<%= taxWise.Version.ToString %>>
                     <TaxWisePluginAddress><%= taxWise.TaxWisePluginAddress %></TaxWisePluginAddress>
                     <TaxWisePluginPort><%= taxWise.TaxWisePluginPort %></TaxWisePluginPort>
                     <TaxWiseBasicServiceURL><%= taxWise.TaxWiseBasicServiceURL %></TaxWiseBasicServiceURL>
                     <Username><%= taxWise.Username %></Username>
-                    <Password><%= taxWise.Password %></Password>
+                    <Password><%= encryptPassword(taxWise.Password) %></Password>
                 </TaxWiseSubmissionInformation>
                 <ClientInformation>
                     <DocuProServerLocation><%= client.DocuProServerAddress %></DocuProServerLocation>
@@ -222,6 +225,27 @@ Public Class InformationFactory
                     <ShowToastForERecording><%= client.ToastForERecording %></ShowToastForERecording>
                 </ClientInformation>
             </LocalCommunicator>.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Encrypts a password for the current Windows user, as Base64 text for the settings file.
+    ''' </summary>
+    Friend Shared Function encryptPassword(password As String) As String
+        If String.IsNullOrEmpty(password) Then Return password
+        Return Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(password), Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>
+    ''' A stored value that encryptPassword did not write, such as one typed into the file, is
+    ''' the password as it stands.
+    ''' </summary>
+    Friend Shared Function decryptPassword(storedPassword As String) As String
+        If String.IsNullOrEmpty(storedPassword) Then Return storedPassword
+        Try
+            Return Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(storedPassword), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
+            Return storedPassword
+        End Try
     End Function
 
     Private ReadOnly Property DefaultSettingsFilePath

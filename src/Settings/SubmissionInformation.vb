@@ -105,8 +105,8 @@ Public Class SubmissionInformation
     End Property
 
     ''' <summary>
-    ''' This setter raises no Notify. The value is written as the section's version attribute but is
-    ''' not read back on load.
+    ''' This setter raises no Notify. The value is written as the section's version attribute and is
+    ''' read back on load.
     ''' </summary>
     Public Property Version As Double
         Get
