@@ -55,7 +55,7 @@ Public Class NotificationTests
     <Fact>
     Public Sub TextNotificationArrivesInTheLogAndAsAlertsAsTheSettingsSay()
         modMain.CurrentUser = New cUser With {.UserID = 1, .UserName = "demouser"}
-        Dim logView As New ViewModel.NotificationServiceLogViewModel
+        Dim logViews = {New ViewModel.NotificationServiceLogViewModel, New ViewModel.NotificationServiceLogViewModel}
         Dim log = ViewModel.NotificationServiceLogViewModel.Log
         Dim manager = register()
         Dim sounds As New List(Of String)
@@ -71,10 +71,24 @@ Public Class NotificationTests
             notify.Message = messages(i)
             manager.Notify(notify)
             Assert.True(pumpUntil(Function() log.Any(Function(entry) entry.Message = notify.Message)))
+            Assert.Single(log, Function(entry) entry.Message = notify.Message)
         Next
         manager.Unregister()
         Assert.Equal({"Counter closes at noon"}, sounds)
         Assert.Equal(messages, toasts)
+    End Sub
+
+    ''' <summary>
+    ''' The log is read on other threads while the window's thread writes to it.
+    ''' </summary>
+    <Fact>
+    Public Sub LogStaysOpenToOtherThreadsAfterACallWithABadIndex()
+        Dim log As New ViewModel.Mvvm.SafeObservableCollection(Of String)
+        log.Add("Registered")
+        Assert.Throws(Of ArgumentOutOfRangeException)(Function() log(1))
+        Assert.True(Tasks.Task.Run(Sub() log.CopyTo(New String(0) {}, 0)).Wait(2000))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() log.Insert(5, "Unregistered"))
+        Assert.True(Tasks.Task.Run(Function() log.Count).Wait(2000))
     End Sub
 
     <Fact>

@@ -188,10 +188,10 @@ Namespace ViewModel
             Get
                 Dim majorVersion As Integer = My.Application.Info.Version.Major
                 Dim minorVersion As Integer = My.Application.Info.Version.Minor
-                Dim majorRevision As Integer = My.Application.Info.Version.MajorRevision
-                Dim minorRevision As Integer = My.Application.Info.Version.MinorRevision
+                Dim buildNumber As Integer = My.Application.Info.Version.Build
+                Dim revision As Integer = My.Application.Info.Version.Revision
 
-                Return $"Communicator v{majorVersion}.{minorVersion}.{majorRevision}.{minorRevision}"
+                Return $"Communicator v{majorVersion}.{minorVersion}.{buildNumber}.{revision}"
             End Get
         End Property
 

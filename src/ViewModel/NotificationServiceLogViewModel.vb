@@ -21,7 +21,10 @@ Namespace ViewModel
             End Set
         End Property
 
-        Public Sub New()
+        ''' <summary>
+        ''' Shared, so the shared log is subscribed once, however many views are made.
+        ''' </summary>
+        Shared Sub New()
             ' Log.Add posts the entry to the log's dispatcher when the event comes from another
             ' thread.
             AddHandler DocuProNotificationClient.LogMessageObserver.NewLogEntry, Sub(s, e) Log.Add(e.Value)
@@ -30,8 +33,8 @@ Namespace ViewModel
         Public Shared Sub CleanLog()
             ' The log is cleared only once it holds 15 or more entries; 14 stay, 15 are all
             ' removed.
-            If _loggedEntries.Count < 15 Then Return
-            _loggedEntries.Clear()
+            If Log.Count < 15 Then Return
+            Log.Clear()
         End Sub
 
         Private _registerClient As Mvvm.RelayCommand

@@ -76,26 +76,32 @@ Namespace ViewModel.Mvvm
             ' A timeout of -1 waits without limit. CollectionChanged handlers run while the writer
             ' lock is held, so reads from other threads wait until the handlers return.
             sync.AcquireWriterLock(-1)
-            ' Add the item to the backing collection.
-            _collection.Add(item)
+            Try
+                ' Add the item to the backing collection.
+                _collection.Add(item)
 
-            ' Raise the CollectionChanged event to respond to actions (like binding updates) 
-            ' whenever the underlying collection changes.
-            RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object)))
-            sync.ReleaseWriterLock()
+                ' Raise the CollectionChanged event to respond to actions (like binding updates) 
+                ' whenever the underlying collection changes.
+                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object)))
+            Finally
+                sync.ReleaseWriterLock()
+            End Try
         End Sub
 
         ' Function responsible for doing the actual work necessary to modify 
         ' the backing collection.
         Private Sub doClear()
             sync.AcquireWriterLock(-1)
-            ' Clear the backing collection..
-            _collection.Clear()
+            Try
+                ' Clear the backing collection..
+                _collection.Clear()
 
-            ' Raise the CollectionChanged event to respond to actions (like binding updates) 
-            ' whenever the underlying collection changes.
-            RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset))
-            sync.ReleaseWriterLock()
+                ' Raise the CollectionChanged event to respond to actions (like binding updates) 
+                ' whenever the underlying collection changes.
+                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset))
+            Finally
+                sync.ReleaseWriterLock()
+            End Try
         End Sub
 
         Public Function Contains(item As T) As Boolean Implements ICollection(Of T).Contains
@@ -108,8 +114,11 @@ Namespace ViewModel.Mvvm
         Public Sub CopyTo(array() As T, arrayIndex As Integer) Implements ICollection(Of T).CopyTo
             ' This takes the writer lock, so it waits for every reader and writer to finish.
             sync.AcquireWriterLock(-1)
-            _collection.CopyTo(array, arrayIndex)
-            sync.ReleaseWriterLock()
+            Try
+                _collection.CopyTo(array, arrayIndex)
+            Finally
+                sync.ReleaseWriterLock()
+            End Try
         End Sub
 
         Public ReadOnly Property Count As Integer Implements ICollection(Of T).Count
@@ -137,16 +146,25 @@ Namespace ViewModel.Mvvm
                 ' Call the actual method to modify the list.
                 bRet = doRemove(item)
             Else
-                ' Post the remove operation to the queue of the dispatcher (Post == BeginInvoke).
-                Dim frete As DispatcherOperation = _dispatcher.BeginInvoke(New Func(Of T, Boolean)(AddressOf doRemove), item)
+                ' Run the remove operation on the dispatcher's thread and wait for its result.
+                bRet = CBool(_dispatcher.Invoke(New Func(Of T, Boolean)(AddressOf doRemove), item))
             End If
 
             ' Return the result.
             Return bRet
         End Function
 
+        ''' <summary>
+        ''' Enumerates a copy taken under the reader lock, so writes on the dispatcher thread do not
+        ''' disturb it.
+        ''' </summary>
         Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
-            Return _collection.GetEnumerator()
+            sync.AcquireReaderLock(-1)
+            Try
+                Return _collection.ToList().GetEnumerator()
+            Finally
+                sync.ReleaseReaderLock()
+            End Try
         End Function
 
         Public Function IndexOf(item As T) As Integer Implements IList(Of T).IndexOf
@@ -174,9 +192,11 @@ Namespace ViewModel.Mvvm
         Default Public Property Item(index As Integer) As T Implements IList(Of T).Item
             Get
                 sync.AcquireReaderLock(-1)
-                Dim result As T = _collection(index)
-                sync.ReleaseReaderLock()
-                Return result
+                Try
+                    Return _collection(index)
+                Finally
+                    sync.ReleaseReaderLock()
+                End Try
             End Get
             Set(value As T)
                 sync.AcquireWriterLock(-1)
@@ -185,8 +205,11 @@ Namespace ViewModel.Mvvm
                 If _collection.Count = 0 OrElse _collection.Count <= index Then
                     sync.ReleaseWriterLock()
                 Else
-                    _collection(index) = value
-                    sync.ReleaseWriterLock()
+                    Try
+                        _collection(index) = value
+                    Finally
+                        sync.ReleaseWriterLock()
+                    End Try
                 End If
             End Set
         End Property
@@ -208,7 +231,7 @@ Namespace ViewModel.Mvvm
 
         ' Explicit interface implementation
         Public Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return CType(_collection.GetEnumerator(), IEnumerator)
+            Return GetEnumerator()
         End Function
 
         ' Function responsible for doing the actual work necessary to modify 
@@ -224,30 +247,36 @@ Namespace ViewModel.Mvvm
                 Return False
             End If
 
-            ' Remove the item from the backing list, saving whether it succeeded or not.
-            Dim bRet As Boolean = _collection.Remove(item)
+            Try
+                ' Remove the item from the backing list, saving whether it succeeded or not.
+                Dim bRet As Boolean = _collection.Remove(item)
 
-            ' If the backing collection changed (i.e. the remove succeeded) raise the CollectionChanged event.
-            If bRet Then
-                ' Raise the CollectionChanged event to respond to actions (like binding updates) 
-                ' whenever the underlying collection changes.
-                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, CType(item, Object), idx))
-            End If
+                ' If the backing collection changed (i.e. the remove succeeded) raise the CollectionChanged event.
+                If bRet Then
+                    ' Raise the CollectionChanged event to respond to actions (like binding updates) 
+                    ' whenever the underlying collection changes.
+                    RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, CType(item, Object), idx))
+                End If
 
-            sync.ReleaseWriterLock()
-            ' Return the result.
-            Return bRet
+                ' Return the result.
+                Return bRet
+            Finally
+                sync.ReleaseWriterLock()
+            End Try
         End Function
 
         Private Sub doInsert(index As Integer, item As T)
             sync.AcquireWriterLock(-1)
-            ' Insert the item in the backing list.
-            _collection.Insert(index, item)
+            Try
+                ' Insert the item in the backing list.
+                _collection.Insert(index, item)
 
-            ' Raise the CollectionChanged event to respond to actions (like binding updates) 
-            ' whenever the underlying collection changes.
-            RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object), index))
-            sync.ReleaseWriterLock()
+                ' Raise the CollectionChanged event to respond to actions (like binding updates) 
+                ' whenever the underlying collection changes.
+                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object), index))
+            Finally
+                sync.ReleaseWriterLock()
+            End Try
         End Sub
 
         Private Sub doRemoveAt(index As Integer)
@@ -256,13 +285,16 @@ Namespace ViewModel.Mvvm
             If _collection.Count = 0 OrElse _collection.Count <= index Then
                 sync.ReleaseWriterLock()
             Else
-                ' Remove the item at the specified index.
-                _collection.RemoveAt(index)
+                Try
+                    ' Remove the item at the specified index.
+                    _collection.RemoveAt(index)
 
-                ' Raise the CollectionChanged event to respond to actions (like binding updates) 
-                ' whenever the underlying collection changes.
-                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset))
-                sync.ReleaseWriterLock()
+                    ' Raise the CollectionChanged event to respond to actions (like binding updates) 
+                    ' whenever the underlying collection changes.
+                    RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset))
+                Finally
+                    sync.ReleaseWriterLock()
+                End Try
             End If
         End Sub
 
