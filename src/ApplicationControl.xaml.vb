@@ -59,7 +59,7 @@ Partial Public Class eRecordingControl
 
     ' Event handler that notifies when file contents have been selected.
     Public Sub SetSelectedFileContents(packageFileContents As String)
-        PackageFileContents = packageFileContents
+        Me.PackageFileContents = packageFileContents
     End Sub
 
 
@@ -67,22 +67,22 @@ Partial Public Class eRecordingControl
 
 
     ''' <summary>
-    ''' Credentials are checked before the Try, so a missing SubmissionInfo or a failed
-    ''' validation throws out of this handler instead of showing in the result box.
+    ''' A missing SubmissionInfo or a failed credential check shows in the result box, as every
+    ''' other failure of the request does.
     ''' </summary>
     Private Sub SendButton_Click(sender As Object, e As RoutedEventArgs) Handles SendButton.Click
 
-        ' Validate the credentials of the submission information.
-        generateCredentials(SubmissionInfo)
-
-        Dim result As String = String.Empty                                  ' The results of the request.
-        ' If only Web Service or no option is checked, no branch below matches and this keeps
-        ' the enum's default value.
-        Dim authenticationSource As DocuPro_eRecording_Portal.Domain.SourceType         ' Authentication Source of request.
-
-        ' Failures from here on, such as no list selection, a non-numeric Tag or a proxy
-        ' error, end up as message text in the result box.
+        ' Failures from here on, such as missing credentials, no list selection, a non-numeric
+        ' Tag or a proxy error, end up as message text in the result box.
         Try
+            ' Validate the credentials of the submission information.
+            generateCredentials(SubmissionInfo)
+
+            Dim result As String = String.Empty                                  ' The results of the request.
+            ' If only Web Service or no option is checked, no branch below matches and this keeps
+            ' the enum's default value.
+            Dim authenticationSource As DocuPro_eRecording_Portal.Domain.SourceType         ' Authentication Source of request.
+
             ' Determine authentication source based on radio button selection.
             If RadioButtonPlugin.IsChecked.Value Then
                 authenticationSource = DocuPro_eRecording_Portal.Domain.SourceType.LocalPlugin

@@ -133,12 +133,13 @@ Class MainWindow
 
     ''' <summary>
     ''' The checkbox decides between connecting and disconnecting. Each connect creates a new
-    ''' connection manager, a new alert provider and a new tray icon.
+    ''' connection manager, a new alert provider and a new tray icon in place of the last one.
     ''' </summary>
     Private Sub btnRefreshServerConnection_Click(sender As Object, e As RoutedEventArgs) Handles btnRefreshServerConnection.Click
         Dim viewModel As MainWindowViewModel = CType(DataContext, MainWindowViewModel)
         If viewModel.EnableClientNotification Then
             _RegisterWithDocuProServerNotification()
+            _myNotification?.Dispose()
             _myNotification = New Forms.NotifyIcon
         Else
             _DisconnectFromNotification()
@@ -218,9 +219,12 @@ Class MainWindow
         ' Non-numeric text leaves DocumentId without a value, so DoWork answers with the "Please
         ' enter the Document ID" prompt. IsNumeric also accepts fractions, and CInt rounds to
         ' even, so "12.5" becomes 12. Values beyond the Integer range pass IsNumeric but make CInt
-        ' throw OverflowException.
+        ' throw OverflowException, and they too leave DocumentId without a value.
         If IsNumeric(TextBoxDocumentId.Text) Then
-            args.DocumentId = CInt(TextBoxDocumentId.Text)
+            Try
+                args.DocumentId = CInt(TextBoxDocumentId.Text)
+            Catch ex As OverflowException
+            End Try
         End If
         _documentAPIBackgroundWorker.RunWorkerAsync(args)
     End Sub
@@ -232,13 +236,14 @@ Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Empty toasts are skipped. The icon is reloaded from the Resources folder on every call.
+    ''' Empty toasts are skipped. The icon is loaded from the Resources folder on the tray icon's
+    ''' first toast.
     ''' </summary>
     Private Sub _ShowMessage(message As String)
         If String.IsNullOrEmpty(message) Then
             Return
         End If
-        _myNotification.Icon = New Drawing.Icon(System.Windows.Forms.Application.StartupPath & "\Resources\favicon.ico")
+        If _myNotification.Icon Is Nothing Then _myNotification.Icon = New Drawing.Icon(System.Windows.Forms.Application.StartupPath & "\Resources\favicon.ico")
         _myNotification.Visible = True
         _myNotification.ShowBalloonTip(50000, "Document Pro Alert", message, System.Windows.Forms.ToolTipIcon.Info)
     End Sub
@@ -289,6 +294,7 @@ Class MainWindow
 
     Private Sub Window_Closing(sender As Object, e As ComponentModel.CancelEventArgs)
         _DisconnectFromNotification()
+        _myNotification?.Dispose()
     End Sub
 
     ''' <summary>

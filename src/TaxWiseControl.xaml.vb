@@ -28,7 +28,7 @@ Public Class TaxWiseControl
         End Get
         Set(value As String)
             TitleNumberTextBox.Text = value
-            Notify("InputText")
+            Notify("TitleNumber")
         End Set
     End Property
     Public Property SalesTaxNumber As String
@@ -139,16 +139,14 @@ Public Class TaxWiseControl
 
     Private Sub SendButton_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles SendButton.Click
         ResultTextBlock.Text = String.Empty
-        ' Runs before the Try, so an unset SubmissionInfo or a credential check that throws leaves
-        ' the click handler instead of reaching the result box, which is already blank at that
-        ' point.
-        generateCredentials(SubmissionInfo)
-
-        Dim result As String = String.Empty
-
-        Dim uploadSource As SourceType
 
         Try
+            ' An unset SubmissionInfo or a credential check that throws shows in the result box.
+            generateCredentials(SubmissionInfo)
+
+            Dim result As String = String.Empty
+
+            Dim uploadSource As SourceType
 
             ' If neither button is checked, uploadSource keeps the default value of SourceType.
             If RadioButtonPlugin.IsChecked.Value Then
@@ -236,9 +234,10 @@ Public Class TaxWiseControl
     End Sub
 
     Private Function FormatXMlPackage(packageFileContents As String, submissionInformation As TaxWiseSubmissionInformation) As String
-        ' The package is a format string in which {0} becomes the username and {1} the password.
-        ' Literal braces must be doubled, or String.Format throws a FormatException.
-        Return String.Format(packageFileContents, submissionInformation.Username, submissionInformation.Password)
+        ' The package is a format string in which {0} becomes the username and {1} the password,
+        ' both escaped as XML text. Literal braces must be doubled, or String.Format throws a
+        ' FormatException.
+        Return String.Format(packageFileContents, System.Security.SecurityElement.Escape(submissionInformation.Username), System.Security.SecurityElement.Escape(submissionInformation.Password))
     End Function
 
     Private Sub displayResult(result As String)

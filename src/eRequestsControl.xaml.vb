@@ -58,11 +58,10 @@ Partial Public Class eRequestsControl
     End Sub
 
     Private Sub SendButton_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles SendButton.Click
-        ' Runs outside the Try, so a missing submission info or a failed credential check is
-        ' not shown in the result box; the exception leaves this handler.
-        generateCredentials(SubmissionInfo)
-        Dim result = String.Empty
         Try
+            ' A missing submission info or a failed credential check is shown in the result box.
+            generateCredentials(SubmissionInfo)
+            Dim result = String.Empty
 
             ' If neither radio button is checked, selectedSourceType keeps its default enum
             ' value.
@@ -90,8 +89,8 @@ Partial Public Class eRequestsControl
                 Case ERequestSubmissionType.GetFieldValueOptions
                     result = eRequestProxy.GetFieldValueOptions(CInt(InputText))
                 Case ERequestSubmissionType.SubmitERequest
-                    ' The package is a composite format string: {0} becomes the username and
-                    ' {1} the password. Any literal braces in it must be doubled, or
+                    ' The package is a composite format string: {0} becomes the escaped username
+                    ' and {1} the escaped password. Any literal braces in it must be doubled, or
                     ' String.Format throws a FormatException.
                     Dim updatedPackageFileContents = FormatXMlPackage(_packageFileContents, SubmissionInfo)
                     result = eRequestProxy.SubmitERequest(updatedPackageFileContents)
@@ -131,7 +130,8 @@ Partial Public Class eRequestsControl
     End Sub
 
     Private Function FormatXMlPackage(ByVal packageFileContents As String, submissionInformation As ERequestSubmissionInformation) As String
-        Return String.Format(packageFileContents, submissionInformation.Username, submissionInformation.Password)
+        ' The credentials are escaped, so their characters stay text within the XML package.
+        Return String.Format(packageFileContents, System.Security.SecurityElement.Escape(submissionInformation.Username), System.Security.SecurityElement.Escape(submissionInformation.Password))
     End Function
 
     Private Sub displayResult(result As String)
