@@ -24,37 +24,41 @@ Public Class eRecordingProxy
     Public Function SubmitPackage(ByVal PRIA_Package As String) As String
         ' Each call opens its own connection and disconnects before returning the vendor response.
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.TransferPackage(PRIA_Package)
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.TransferPackage(PRIA_Package)
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
     Public Function GetDocumentTypes() As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.GetDocumentTypes()
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.GetDocumentTypes()
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
 
     Public Function GetDocumentTypesWithFees() As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.GetDocumentTypesWithFees()
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.GetDocumentTypesWithFees()
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
     ''' <summary>
     ''' Returns the connector's answer as text; no parsing happens here.
     ''' </summary>
     Public Function CanConnect() As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.CanConnect()
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.CanConnect()
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
     ''' <summary>
@@ -62,26 +66,29 @@ Public Class eRecordingProxy
     ''' </summary>
     Public Function GetStatus(ByVal packageId As String) As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.GetStatus(packageId)
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.GetStatus(packageId)
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
     Public Function RetrieveRecordedPackage(ByVal packageId As String) As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.RetrieveRecordedPackage(packageId)
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.RetrieveRecordedPackage(packageId)
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
     Public Function RetrieveRejectedPackage(ByVal packageId As String) As String
         Dim connector As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-        Dim response As String = connector.RetrieveRejectedPackage(packageId)
-        connector.Disconnect()
-
-        Return response
+        Try
+            Return connector.RetrieveRejectedPackage(packageId)
+        Finally
+            connector.Disconnect()
+        End Try
     End Function
 
     ''' <summary>

@@ -29,40 +29,55 @@ Namespace Domain
         Public Function GetDocument(internalId As Integer, returnImage As Boolean) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocumentAPIPortal.Domain.DocumentAPIServiceConnector = DocumentAPIPortal.Domain.DocumentAPIServiceConnectionFactory.Connection(_configName, _address)
-            returnValue = connection.GetDocument(internalId, returnImage)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocument(internalId, returnImage)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetDocumentsByExternalId(externalId As String, returnImages As Boolean) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocumentAPIPortal.Domain.DocumentAPIServiceConnector = DocumentAPIPortal.Domain.DocumentAPIServiceConnectionFactory.Connection(_configName, _address)
-            returnValue = connection.GetDocumentsByExternalId(externalId, returnImages)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocumentsByExternalId(externalId, returnImages)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetDocuments(xmlSearchRequest As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocumentAPIPortal.Domain.DocumentAPIServiceConnector = DocumentAPIPortal.Domain.DocumentAPIServiceConnectionFactory.Connection(_configName, _address)
-            returnValue = connection.GetDocuments(xmlSearchRequest)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocuments(xmlSearchRequest)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetDocumentAttachment(internalId As Integer) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocumentAPIPortal.Domain.DocumentAPIServiceConnector = DocumentAPIPortal.Domain.DocumentAPIServiceConnectionFactory.Connection(_configName, _address)
-            returnValue = connection.GetDocumentAttachment(internalId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocumentAttachment(internalId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetDocumentTypes() As String
             Dim returnValue As String = String.Empty
             Dim connection As DocumentAPIPortal.Domain.DocumentAPIServiceConnector = DocumentAPIPortal.Domain.DocumentAPIServiceConnectionFactory.Connection(_configName, _address)
-            returnValue = connection.GetDocumentTypes()
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocumentTypes()
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 

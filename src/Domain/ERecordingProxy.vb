@@ -37,8 +37,11 @@ Namespace Domain
         Public Function SubmitPackage(ByVal PRIA_Package As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.TransferPackage(PRIA_Package)
-            connection.Disconnect()
+            Try
+                returnValue = connection.TransferPackage(PRIA_Package)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
@@ -46,8 +49,11 @@ Namespace Domain
             Dim returnValue As String = String.Empty
 
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetDocumentTypes()
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocumentTypes()
+            Finally
+                connection.Disconnect()
+            End Try
 
             Return returnValue
         End Function
@@ -56,8 +62,11 @@ Namespace Domain
             Dim returnValue As String = String.Empty
 
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetDocumentTypesWithFees()
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetDocumentTypesWithFees()
+            Finally
+                connection.Disconnect()
+            End Try
 
             Return returnValue
         End Function
@@ -65,31 +74,43 @@ Namespace Domain
         Public Function CanConnect() As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.CanConnect()
-            connection.Disconnect()
+            Try
+                returnValue = connection.CanConnect()
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetStatus(ByVal packageId As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetStatus(packageId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetStatus(packageId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function RetrieveRecordedPackage(ByVal packageId As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.RetrieveRecordedPackage(packageId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.RetrieveRecordedPackage(packageId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
         Public Function RetrieveRejectedPackage(ByVal packageId As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.RetrieveRejectedPackage(packageId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.RetrieveRejectedPackage(packageId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 

@@ -25,43 +25,58 @@ Namespace Domain
                                           ByVal makeCode As String, ByVal modelCode As String, ByVal bodyTypeCode As String, ByVal year As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetMatchingTitles(titleNumber, ownerName, issueDate, vin, salesTaxNumber, typeCode, makeCode, modelCode, bodyTypeCode, year)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetMatchingTitles(titleNumber, ownerName, issueDate, vin, salesTaxNumber, typeCode, makeCode, modelCode, bodyTypeCode, year)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetTitle(ByVal titleNumber As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetTitle(titleNumber)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetTitle(titleNumber)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetTitles(ByVal titleNumbers As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            ' Splits on "|" with empty entries kept: "A||B" gives three numbers, one of them
-            ' empty, and "" gives a single empty number. Nothing throws NullReferenceException.
-            Dim numbers() As String = titleNumbers.Split("|"c)
-            returnValue = connection.GetTitles(numbers)
-            connection.Disconnect()
+            Try
+                ' Splits on "|" with empty entries kept: "A||B" gives three numbers, one of them
+                ' empty, and "" gives a single empty number. Nothing throws NullReferenceException.
+                Dim numbers() As String = titleNumbers.Split("|"c)
+                returnValue = connection.GetTitles(numbers)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function UpdateSalesTaxNumber(ByVal titleNumber As String, ByVal salesTaxNumber As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.UpdateSalesTaxNumber(titleNumber, salesTaxNumber)
-            connection.Disconnect()
+            Try
+                returnValue = connection.UpdateSalesTaxNumber(titleNumber, salesTaxNumber)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function CanConnect() As String
             Dim returnValue As String = String.Empty
             Dim connection As AConnector = ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.CanConnect()
-            connection.Disconnect()
+            Try
+                returnValue = connection.CanConnect()
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 

@@ -24,40 +24,55 @@ Namespace Domain
         Public Function GetForms() As String
             Dim returnValue As String = String.Empty
             Dim connection As DocuPro_eRequest_Portal.AConnector = DocuPro_eRequest_Portal.ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetERequestForms()
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetERequestForms()
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetFormFields(ByVal formId As Integer) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocuPro_eRequest_Portal.AConnector = DocuPro_eRequest_Portal.ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetFormFields(formId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetFormFields(formId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function GetFieldValueOptions(ByVal optionSetId As Integer) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocuPro_eRequest_Portal.AConnector = DocuPro_eRequest_Portal.ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.GetFieldValueOptions(optionSetId)
-            connection.Disconnect()
+            Try
+                returnValue = connection.GetFieldValueOptions(optionSetId)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function TestConnection() As String
             Dim returnValue As String = String.Empty
             Dim connection As DocuPro_eRequest_Portal.AConnector = DocuPro_eRequest_Portal.ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.TestConnection()
-            connection.Disconnect()
+            Try
+                returnValue = connection.TestConnection()
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
         Public Function SubmitERequest(ByVal eRequestXml As String) As String
             Dim returnValue As String = String.Empty
             Dim connection As DocuPro_eRequest_Portal.AConnector = DocuPro_eRequest_Portal.ConnectionFactory.Connection(_configName, _address, _source)
-            returnValue = connection.SubmitERequest(eRequestXml)
-            connection.Disconnect()
+            Try
+                returnValue = connection.SubmitERequest(eRequestXml)
+            Finally
+                connection.Disconnect()
+            End Try
             Return returnValue
         End Function
 
