@@ -149,8 +149,8 @@ Partial Public Class eRecordingControl
         Using dialog As New Forms.SaveFileDialog()
             If dialog.ShowDialog() = Forms.DialogResult.OK Then
                 Using stream = New IO.FileStream(dialog.FileName, IO.FileMode.Create, IO.FileAccess.ReadWrite)
-                    Dim _bytes As Byte() = Text.Encoding.Default.GetBytes(ResultTextBlock.Text)
-                    stream.Write(_bytes, 0, _bytes.Length)
+                    Dim bytes As Byte() = Text.Encoding.Default.GetBytes(ResultTextBlock.Text)
+                    stream.Write(bytes, 0, bytes.Length)
                     stream.Flush()
                     stream.Close()
                 End Using
@@ -191,8 +191,7 @@ Partial Public Class eRecordingControl
         ' local time and {2} the package number. Literal braces in the XML must be doubled ({{
         ' }}) or String.Format throws FormatException. A bare {1} uses the current culture's
         ' date format unless the package gives one, as in {1:yyyy-MM-dd}.
-        packageFileContents = String.Format(packageFileContents, SubmissionInfo.VendorCode, DateTime.Now, getPackageNumber())
-        Return packageFileContents
+        Return String.Format(packageFileContents, SubmissionInfo.VendorCode, DateTime.Now, getPackageNumber())
     End Function
 
     ''' <summary>
@@ -202,10 +201,10 @@ Partial Public Class eRecordingControl
     ''' </summary>
     Private Function getPackageNumber() As String
         ' Get the millisecond component of the current time
-        Dim millisecondsSinceLastBoot As Integer = DateTime.Now.Millisecond
+        Dim millisecond As Integer = DateTime.Now.Millisecond
 
         If String.IsNullOrEmpty(CustomPackageNumber) Then
-            Dim randomGenerator As New Random(millisecondsSinceLastBoot)
+            Dim randomGenerator As New Random(millisecond)
             ' Random.Next returns a non-negative value below Int32.MaxValue.
             Return randomGenerator.Next.ToString()
         Else
@@ -224,7 +223,7 @@ Partial Public Class eRecordingControl
         _SetRadioEnabledState()
     End Sub
 
-    Private Sub RadioButtonLegacyService_Click(sender As Object, e As RoutedEventArgs) Handles RadioButtonWebService.Click
+    Private Sub RadioButtonWebService_Click(sender As Object, e As RoutedEventArgs) Handles RadioButtonWebService.Click
         _SetRadioEnabledState()
     End Sub
 

@@ -42,13 +42,13 @@ Partial Public Class ClientInformationDialog
     End Sub
 
     Private Sub Window_Closed(sender As Object, e As EventArgs)
-        Dim submContext = DirectCast(Me.DataContext, ViewModel.ClientViewModel)
-        If submContext IsNot Nothing Then
-            submContext.Closing()
+        Dim context = DirectCast(Me.DataContext, ViewModel.ClientViewModel)
+        If context IsNot Nothing Then
+            context.Closing()
         End If
     End Sub
 
-    Private Sub SubmissionInformationDialog_KeyDown(sender As Object, e As Input.KeyEventArgs) Handles Me.KeyDown
+    Private Sub ClientInformationDialog_KeyDown(sender As Object, e As Input.KeyEventArgs) Handles Me.KeyDown
         Select Case e.Key
             Case Key.Enter
                 ' Closing raises Closed, so Enter also runs the view model's Closing step.

@@ -49,7 +49,7 @@ Public Class ERequestSubmissionInformationDialog
 
     End Sub
 
-    Private Sub SubmissionInformationDialog_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub ERequestSubmissionInformationDialog_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         Select Case e.Key
             Case Key.Enter

@@ -200,7 +200,7 @@ Class MainWindow
         viewModel.ShowDocumentAPIProgress = True
         viewModel.AllowProcessDocumentAPIRequest = False
         Dim args As New DocumentAPIBackgroundWorkerEventArgs()
-        Dim selectedComboBoxItem As ListBoxItem = ListBoxDocumentAPIMethod.SelectedItem
+        Dim selectedListBoxItem As ListBoxItem = ListBoxDocumentAPIMethod.SelectedItem
 
         args.DocumentNumber = TextBoxDocumentNumber.Text
         ' The checkbox is two-state, so IsChecked always has a value.
@@ -215,7 +215,7 @@ Class MainWindow
         ' The ListBoxItem Tag strings "1" to "4" are compared in DoWork against
         ' DocuPro.Common.Enums.DocumentAPIMethods, so the tags in the XAML must stay in step with
         ' that enum.
-        args.ActionItem = CInt(selectedComboBoxItem.Tag)
+        args.ActionItem = CInt(selectedListBoxItem.Tag)
         ' Non-numeric text leaves DocumentId without a value, so DoWork answers with the "Please
         ' enter the Document ID" prompt. IsNumeric also accepts fractions, and CInt rounds to
         ' even, so "12.5" becomes 12. Values beyond the Integer range pass IsNumeric but make CInt
@@ -256,7 +256,7 @@ Class MainWindow
         If alert.ShouldPlaySound = False Then
             Return
         End If
-        _alertPlayer.Position = TimeSpan.FromMilliseconds(0)
+        _alertPlayer.Position = TimeSpan.Zero
         _alertPlayer.Play()
     End Sub
 

@@ -158,11 +158,11 @@ Public Class TaxWiseControl
             Dim selection As ListBoxItem = CType(CallTypeListBox.SelectedItem, ListBoxItem)
             ' With no item selected, selection is Nothing. A Tag that is not an integer string
             ' makes Parse throw. Both failures are caught and their message is shown.
-            Dim intSelection As TaxWiseSubmissionType = CType(Integer.Parse(CStr(selection.Tag)), TaxWiseSubmissionType)
+            Dim selectedCallType As TaxWiseSubmissionType = CType(Integer.Parse(CStr(selection.Tag)), TaxWiseSubmissionType)
 
 
             ' A selection that matches no case leaves result empty, so the result box is cleared.
-            Select Case intSelection
+            Select Case selectedCallType
                 Case TaxWiseSubmissionType.GetMatchingTitle
                     result = (New TaxWiseProxy(SubmissionInfo, uploadSource)).GetMatchingTitles(TitleNumber, OwnerName, IssueDate, VIN,
                                                                                            SalesTaxNumber, TypeCode, MakeCode, ModelCode, BodyTypeCode, Year)
@@ -242,7 +242,6 @@ Public Class TaxWiseControl
 
     Private Sub displayResult(result As String)
         ResultTextBlock.Text = result
-        result = String.Empty
     End Sub
 
     Private Sub Notify(propertyName As String)

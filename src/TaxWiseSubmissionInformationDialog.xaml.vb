@@ -44,7 +44,7 @@ Partial Public Class TaxWiseSubmissionInformationDialog
     ''' Enter closes at once, and the Closed handler then lets the view model finish. Other keys are
     ''' ignored.
     ''' </summary>
-    Private Sub SubmissionInformationDialog_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub TaxWiseSubmissionInformationDialog_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.Key
             Case Key.Enter
                 Me.Close()
