@@ -6,7 +6,7 @@ Public Class SendERequestNotificationWindow
     Private _notification As ERequestNotification
     Private _notificationPackage As ERequestNotificationPackage
     Private _notificationServerAddress As String
-    Public ReadOnly Property ERecordingNotification As ERequestNotificationPackage
+    Public ReadOnly Property ERequestNotification As ERequestNotificationPackage
         Get
             Return _notificationPackage
         End Get
@@ -27,7 +27,7 @@ Public Class SendERequestNotificationWindow
         _notificationServerAddress = serverAddress
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click
+    Private Sub SendButton_Click(sender As Object, e As RoutedEventArgs) Handles SendButton.Click
         ' Close runs only after Notify returns; if sending throws, the window stays open.
         Send()
         Close()
@@ -43,10 +43,10 @@ Public Class SendERequestNotificationWindow
     End Sub
 
     Private Function convertContextToPackage() As Object
-        Dim var = CType(DataContext, ERequestNotificationPackage)
+        Dim package = CType(DataContext, ERequestNotificationPackage)
         ' Entries that fail to parse are dropped: "4, 7,abc,,9" gives 4, 7, 9, and empty text
         ' sends an empty list.
-        Dim parseNumbers = TextBox5.Text.Split(CChar(","))
+        Dim parseNumbers = RelatedUserIdsTextBox.Text.Split(CChar(","))
         Dim intNumbers As New List(Of Integer)
         For Each number In parseNumbers
             Dim parsednumber As Integer
@@ -55,7 +55,7 @@ Public Class SendERequestNotificationWindow
             End If
         Next
 
-        var.RelatedUserIds = intNumbers
-        Return var
+        package.RelatedUserIds = intNumbers
+        Return package
     End Function
 End Class

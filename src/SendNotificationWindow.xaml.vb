@@ -25,7 +25,7 @@ Public Class SendNotificationWindow
         _notificationServerAddress = serverAddress
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs) Handles Button1.Click
+    Private Sub SendButton_Click(sender As Object, e As RoutedEventArgs) Handles SendButton.Click
         ' Close is skipped if Send throws, leaving the window open with its input intact.
         Send()
         Close()
@@ -42,10 +42,10 @@ Public Class SendNotificationWindow
     End Sub
 
     Private Function convertContextToPackage() As Object
-        Dim var = CType(DataContext, ERecordNotificationPackage)
+        Dim package = CType(DataContext, ERecordNotificationPackage)
         ' Unparsable or out-of-range entries are skipped: "12, x,,3" yields 12 and 3. Surrounding
         ' spaces are accepted, and blank text sends an empty list.
-        Dim parseNumbers = TextBox5.Text.Split(CChar(","))
+        Dim parseNumbers = RelatedUserIdsTextBox.Text.Split(CChar(","))
         Dim intNumbers As New List(Of Integer)
         For Each number In parseNumbers
             Dim parsednumber As Integer
@@ -54,7 +54,7 @@ Public Class SendNotificationWindow
             End If
         Next
 
-        var.RelatedUserIds = intNumbers
-        Return var
+        package.RelatedUserIds = intNumbers
+        Return package
     End Function
 End Class
