@@ -73,16 +73,16 @@ Namespace ViewModel.Mvvm
         ' Function responsible for doing the actual work necessary to modify 
         ' the backing collection.
         Private Sub doAdd(item As T)
-            ' A timeout of -1 waits without limit. CollectionChanged handlers run while the writer
-            ' lock is held, so reads from other threads wait until the handlers return.
-            sync.AcquireWriterLock(-1)
+            ' CollectionChanged handlers run while the writer lock is held, so reads from other
+            ' threads wait until the handlers return.
+            sync.AcquireWriterLock(Timeout.Infinite)
             Try
                 ' Add the item to the backing collection.
                 _collection.Add(item)
 
                 ' Raise the CollectionChanged event to respond to actions (like binding updates) 
                 ' whenever the underlying collection changes.
-                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object)))
+                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, item))
             Finally
                 sync.ReleaseWriterLock()
             End Try
@@ -91,7 +91,7 @@ Namespace ViewModel.Mvvm
         ' Function responsible for doing the actual work necessary to modify 
         ' the backing collection.
         Private Sub doClear()
-            sync.AcquireWriterLock(-1)
+            sync.AcquireWriterLock(Timeout.Infinite)
             Try
                 ' Clear the backing collection..
                 _collection.Clear()
@@ -105,7 +105,7 @@ Namespace ViewModel.Mvvm
         End Sub
 
         Public Function Contains(item As T) As Boolean Implements ICollection(Of T).Contains
-            sync.AcquireReaderLock(-1)
+            sync.AcquireReaderLock(Timeout.Infinite)
             Dim result As Boolean = _collection.Contains(item)
             sync.ReleaseReaderLock()
             Return result
@@ -113,7 +113,7 @@ Namespace ViewModel.Mvvm
 
         Public Sub CopyTo(array() As T, arrayIndex As Integer) Implements ICollection(Of T).CopyTo
             ' This takes the writer lock, so it waits for every reader and writer to finish.
-            sync.AcquireWriterLock(-1)
+            sync.AcquireWriterLock(Timeout.Infinite)
             Try
                 _collection.CopyTo(array, arrayIndex)
             Finally
@@ -123,7 +123,7 @@ Namespace ViewModel.Mvvm
 
         Public ReadOnly Property Count As Integer Implements ICollection(Of T).Count
             Get
-                sync.AcquireReaderLock(-1)
+                sync.AcquireReaderLock(Timeout.Infinite)
                 Dim result As Integer = _collection.Count
                 sync.ReleaseReaderLock()
                 Return result
@@ -159,7 +159,7 @@ Namespace ViewModel.Mvvm
         ''' disturb it.
         ''' </summary>
         Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
-            sync.AcquireReaderLock(-1)
+            sync.AcquireReaderLock(Timeout.Infinite)
             Try
                 Return _collection.ToList().GetEnumerator()
             Finally
@@ -168,7 +168,7 @@ Namespace ViewModel.Mvvm
         End Function
 
         Public Function IndexOf(item As T) As Integer Implements IList(Of T).IndexOf
-            sync.AcquireReaderLock(-1)
+            sync.AcquireReaderLock(Timeout.Infinite)
             Dim result As Integer = _collection.IndexOf(item)
             sync.ReleaseReaderLock()
             Return result
@@ -191,7 +191,7 @@ Namespace ViewModel.Mvvm
 
         Default Public Property Item(index As Integer) As T Implements IList(Of T).Item
             Get
-                sync.AcquireReaderLock(-1)
+                sync.AcquireReaderLock(Timeout.Infinite)
                 Try
                     Return _collection(index)
                 Finally
@@ -199,7 +199,7 @@ Namespace ViewModel.Mvvm
                 End Try
             End Get
             Set(value As T)
-                sync.AcquireWriterLock(-1)
+                sync.AcquireWriterLock(Timeout.Infinite)
                 ' An index at or past Count is ignored and leaves the list as it was. No
                 ' CollectionChanged is raised here, even for a successful write.
                 If _collection.Count = 0 OrElse _collection.Count <= index Then
@@ -237,7 +237,7 @@ Namespace ViewModel.Mvvm
         ' Function responsible for doing the actual work necessary to modify 
         ' the backing collection.
         Private Function doRemove(item As T) As Boolean
-            sync.AcquireWriterLock(-1)
+            sync.AcquireWriterLock(Timeout.Infinite)
             ' The index is taken before removing because the Remove event must carry the item's
             ' old position. List.Remove drops the first match, the same item IndexOf found.
             Dim idx As Integer = _collection.IndexOf(item)
@@ -255,7 +255,7 @@ Namespace ViewModel.Mvvm
                 If bRet Then
                     ' Raise the CollectionChanged event to respond to actions (like binding updates) 
                     ' whenever the underlying collection changes.
-                    RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, CType(item, Object), idx))
+                    RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, item, idx))
                 End If
 
                 ' Return the result.
@@ -266,21 +266,21 @@ Namespace ViewModel.Mvvm
         End Function
 
         Private Sub doInsert(index As Integer, item As T)
-            sync.AcquireWriterLock(-1)
+            sync.AcquireWriterLock(Timeout.Infinite)
             Try
                 ' Insert the item in the backing list.
                 _collection.Insert(index, item)
 
                 ' Raise the CollectionChanged event to respond to actions (like binding updates) 
                 ' whenever the underlying collection changes.
-                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, CType(item, Object), index))
+                RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Add, item, index))
             Finally
                 sync.ReleaseWriterLock()
             End Try
         End Sub
 
         Private Sub doRemoveAt(index As Integer)
-            sync.AcquireWriterLock(-1)
+            sync.AcquireWriterLock(Timeout.Infinite)
             ' Exit if list is empty
             If _collection.Count = 0 OrElse _collection.Count <= index Then
                 sync.ReleaseWriterLock()
