@@ -130,11 +130,11 @@ New ClientInformation() With
      .ToastForERecording = settings1.<ClientInformation>.<ShowToastForERecording>.Value
 })
 
-        Dim theBest As Tuple(Of Double, SubmissionInformation, ClientInformation) = settings.FirstOrDefault()
+        Dim information As Tuple(Of Double, SubmissionInformation, ClientInformation) = settings.FirstOrDefault()
 
         ' Without a result, the returned object has Nothing for both information parts and version
         ' 0.
-        If theBest IsNot Nothing Then Return New LocalInformation() With {.ClientInformation = theBest.Item3, .SubmissionInformation = theBest.Item2, .Version = theBest.Item1}
+        If information IsNot Nothing Then Return New LocalInformation() With {.ClientInformation = information.Item3, .SubmissionInformation = information.Item2, .Version = information.Item1}
 
         Return New LocalInformation
     End Function
@@ -143,12 +143,12 @@ New ClientInformation() With
         Dim info As SubmissionInformation = localInformation.SubmissionInformation
         Dim ci As ClientInformation = localInformation.ClientInformation
         ' The root version written here is what the next start compares with the defaults.
-        Dim vlVersion As Double = localInformation.Version
+        Dim version As Double = localInformation.Version
 
         ' Element names must match those read in convertXmlToLocalInformation or values are lost
         ' on reload.
         Dim DocumentElement = New XElement("LocalCommunicator",
-              New XAttribute("version", vlVersion.ToString),
+              New XAttribute("version", version.ToString),
               New XElement("SubmissionInformation",
                            New XAttribute("version", info.Version.ToString),
                            New XElement("ERecordingPluginAddress", info.ERecordingPluginAddress),
