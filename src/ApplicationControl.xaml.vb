@@ -137,7 +137,6 @@ Partial Public Class eRecordingControl
 
         Catch ex As Exception
             displayResult(ex.Message)
-        Finally
         End Try
     End Sub
 

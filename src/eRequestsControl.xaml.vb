@@ -99,7 +99,6 @@ Partial Public Class eRequestsControl
         Catch ex As Exception
             ' Only the message is shown; the stack trace is dropped.
             displayResult(ex.Message)
-        Finally
         End Try
     End Sub
 
