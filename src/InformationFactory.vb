@@ -79,19 +79,14 @@ Public Class InformationFactory
 
         Dim settingsText As String = String.Empty
 
-        Try
-            ' A missing file yields an empty string, which makes the caller write defaults.
-            If File.Exists(path) Then
-                Using sr As StreamReader = File.OpenText(path)
-                    settingsText = sr.ReadToEnd()
-                End Using
-            End If
-
-        Catch ex As Exception
-            ' A read failure is passed on, so the next save cannot overwrite the stored settings
-            ' with the built-in defaults.
-            Throw
-        End Try
+        ' A missing file yields an empty string, which makes the caller write defaults. A read
+        ' failure is passed on, so the next save cannot overwrite the stored settings with the
+        ' built-in defaults.
+        If File.Exists(path) Then
+            Using sr As StreamReader = File.OpenText(path)
+                settingsText = sr.ReadToEnd()
+            End Using
+        End If
 
         Return settingsText
     End Function

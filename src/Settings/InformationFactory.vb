@@ -81,18 +81,13 @@ Public Class InformationFactory
         ' Stays empty when the file does not exist, which initializeSession treats as having no
         ' file.
         Dim contents As String = String.Empty
-        Try
-            If File.Exists(path) Then
-                Using sr As StreamReader = File.OpenText(path)
-                    contents = sr.ReadToEnd
-                End Using
-            End If
-
-        Catch ex As Exception
-            ' A read error is passed on: loading the defaults here would let the next save
-            ' overwrite the stored settings with them.
-            Throw
-        End Try
+        ' A read error is passed on: loading the defaults here would let the next save
+        ' overwrite the stored settings with them.
+        If File.Exists(path) Then
+            Using sr As StreamReader = File.OpenText(path)
+                contents = sr.ReadToEnd
+            End Using
+        End If
 
         Return contents
     End Function
